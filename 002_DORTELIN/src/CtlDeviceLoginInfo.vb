@@ -1,0 +1,145 @@
+''' <summary>
+''' Edits one device's login details and raises DeviceAdded or DeviceModify only after a test login
+''' succeeds.
+''' </summary>
+Public Class CtlDeviceLoginInfo
+    Public Event DeviceAdded(devInfo As ClsDBDevices.DBDeviceInfo)
+    Public Event DeviceModify(devInfo As ClsDBDevices.DBDeviceInfo)
+    Public Event CancelButtonClicked()
+
+    Private m_StrLangAdd As String
+
+    Private m_StrLangModify As String
+
+    Private m_Action As ActionEnum
+    Public Enum ActionEnum
+        AddNew = 0
+        Modify = 1
+    End Enum
+
+    Public Property Action As ActionEnum
+        Set(value As ActionEnum)
+            ' The button text comes from strings that SetLang fills, so call SetLang first.
+            ' SetLang also overwrites the button text, so set Action after it.
+            m_Action = value
+            If m_Action = ActionEnum.AddNew Then
+                btnOK.Text = m_StrLangAdd
+            ElseIf m_Action = ActionEnum.Modify Then
+                btnOK.Text = m_StrLangModify
+            End If
+        End Set
+        Get
+            Return m_Action
+        End Get
+    End Property
+
+    Public Sub LoadDeviceInfo(pointname As String,
+                              devicename As String,
+                              ip As String, port As Integer, username As String, password As String)
+        ' SetLang rewrites this caption without the point name, so call SetLang before this
+        ' method.
+        TpIP.Text = G_LangWK.GetUnit("controls").GetUnit("CtlDeviceLoginInfo").GetUnit("tpIP").GetText & pointname
+        CTxtDevName.Text = devicename
+        CTxtIP.Text = ip
+        CTxtPort.Text = CStr(port)
+        CTxtUsername.Text = username
+        CTxtPassword.Text = password
+    End Sub
+
+    Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
+        If CTxtDevName.Text.Trim = "" Then
+            MsgBox(CTxtDevName.CaptionL & G_LangWK.GetUnit("msgs").GetUnit("00023").GetText, vbOKOnly, G_MSG_TITLE)
+            CTxtDevName.Focus()
+            Exit Sub
+        End If
+
+        ' Only a new device must have an unused name, so a modified device can keep its own name.
+        If m_Action = ActionEnum.AddNew Then
+            If G_Devices.ContainsDeviceName(CTxtDevName.Text.Trim) Then
+                MsgBox(G_LangWK.GetUnit("msgs").GetUnit("00024").GetText, vbOKOnly, G_MSG_TITLE)
+                CTxtDevName.Focus()
+                CTxtDevName.SelectAll()
+                Exit Sub
+            End If
+        End If
+
+        If CTxtIP.Text.Trim = "" Then
+            MsgBox(CTxtIP.CaptionL & G_LangWK.GetUnit("msgs").GetUnit("00023").GetText, vbOKOnly, G_MSG_TITLE)
+            CTxtIP.Focus()
+            Exit Sub
+        End If
+
+        If CTxtPort.Text.Trim = "" Then
+            MsgBox(CTxtPort.CaptionL & G_LangWK.GetUnit("msgs").GetUnit("00023").GetText, vbOKOnly, G_MSG_TITLE)
+            CTxtPort.Focus()
+            Exit Sub
+        End If
+
+        ' The password is not checked and may be empty.
+        If CTxtUsername.Text.Trim = "" Then
+            MsgBox(CTxtUsername.CaptionL & G_LangWK.GetUnit("msgs").GetUnit("00023").GetText, vbOKOnly, G_MSG_TITLE)
+            CTxtUsername.Focus()
+            Exit Sub
+        End If
+
+        '权限
+        Dim rightValid As Integer = -1
+        '错误信息
+        Dim errmsg As String = ""
+
+        Dim measAsa As New ClsDBDevices.DBDeviceInfo
+        With measAsa
+            ' Integer.Parse throws on port text that is not a whole number within Integer range.
+            ' Only emptiness is checked above.
+            .LoginID = HCLoginDevice(CTxtIP.Text.Trim,
+                                     CStr(Integer.Parse(CTxtPort.Text.Trim)),
+                                     CTxtUsername.Text,
+                                     CTxtPassword.Text,
+                                     Nothing,
+                                     errmsg
+                                     )
+        End With
+
+        If measAsa.LoginID >= 0 Then
+            If rightValid < 0 Then
+                ' The login only tests the details. The session is closed at once and the reported
+                ' record carries LoginID -1, so the host has to log in again itself.
+                ClsHCNetSDK.NET_DVR_Logout_V30(measAsa.LoginID)
+
+                measAsa.DeviceName = CTxtDevName.Text
+                measAsa.DevicePort = Integer.Parse(CTxtPort.Text.Trim)
+                measAsa.DeviceIP = CTxtIP.Text.Trim
+                measAsa.UserName = CTxtUsername.Text
+                measAsa.Password = CTxtPassword.Text
+                measAsa.LoginID = -1
+
+                If Me.Action = ActionEnum.AddNew Then
+                    RaiseEvent DeviceAdded(measAsa)
+                ElseIf Me.Action = ActionEnum.Modify Then
+                    RaiseEvent DeviceModify(measAsa)
+                End If
+            End If
+        Else
+            ' On failure no event is raised and the entered values stay in the fields.
+            MessageBox.Show(errmsg, ModMain.G_MSG_TITLE)
+        End If
+    End Sub
+
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+        RaiseEvent CancelButtonClicked()
+    End Sub
+
+    Public Sub SetLang()
+        m_StrLangAdd = G_LangWK.GetUnit("commons").GetUnit("add").GetText
+        m_StrLangModify = G_LangWK.GetUnit("commons").GetUnit("modify").GetText
+        CTxtDevName.CaptionL = G_LangWK.GetUnit("controls").GetUnit("CtlDeviceLoginInfo").GetUnit("ctxtDevName").GetText
+        CTxtIP.CaptionL = G_LangWK.GetUnit("controls").GetUnit("CtlDeviceLoginInfo").GetUnit("ctxtIP").GetText
+        CTxtPort.CaptionL = G_LangWK.GetUnit("controls").GetUnit("CtlDeviceLoginInfo").GetUnit("ctxtPort").GetText
+        CTxtUsername.CaptionL = G_LangWK.GetUnit("controls").GetUnit("CtlDeviceLoginInfo").GetUnit("ctxtUsername").GetText
+        CTxtPassword.CaptionL = G_LangWK.GetUnit("controls").GetUnit("CtlDeviceLoginInfo").GetUnit("ctxtPassword").GetText
+        ChkTLS.Text = G_LangWK.GetUnit("controls").GetUnit("CtlDeviceLoginInfo").GetUnit("ChkTLS").GetText
+        btnOK.Text = G_LangWK.GetUnit("controls").GetUnit("CtlDeviceLoginInfo").GetUnit("btnOK").GetText
+        btnCancel.Text = G_LangWK.GetUnit("controls").GetUnit("CtlDeviceLoginInfo").GetUnit("btnCancel").GetText
+        TpIP.Text = G_LangWK.GetUnit("controls").GetUnit("CtlDeviceLoginInfo").GetUnit("tpIP").GetText
+    End Sub
+End Class
