@@ -1,5 +1,5 @@
 Imports SysDBLib
-Module ModLang
+Public Module ModLang
     Public G_DBWorker As ClsDBWorker
     Public G_Langs As DataTable
     ''' <summary>
@@ -23,6 +23,10 @@ Module ModLang
         unit_id
         unit_name
         parent_unit_id
+    End Enum
+    Public Enum LangEnum
+        EN = 0
+        CN_S = 1
     End Enum
     Enum LangColumnsEnum
         lang_id
