@@ -16,11 +16,11 @@ Public Class ClsPlanDates
         Public PlanDateStatus As Integer
 
         Public Function PlanActions() As Collection(Of ClsPlanActions.PlanActionInfo)
-            Return m_PlanActions.Item(PlanDateID)
+            Return m_PlanActions.PlanActions(PlanDateID)
         End Function
 
         Public Function PlanActions(acttype As Integer) As Collection(Of ClsPlanActions.PlanActionInfo)
-            Return m_PlanActions.Item(PlanDateID, acttype)
+            Return m_PlanActions.PlanActions(PlanDateID, acttype)
         End Function
 
         Public Function ContainsPlanAction(act_type As Integer, act_start_time As String, new_act_start_time As String, new_act_end_time As String) As Boolean
@@ -122,13 +122,13 @@ Public Class ClsPlanDates
 
     Public ReadOnly Property PlanActions(plan_date_id As Integer) As Collection(Of ClsPlanActions.PlanActionInfo)
         Get
-            Return Actions.Item(plan_date_id)
+            Return Actions.PlanActions(plan_date_id)
         End Get
     End Property
 
     Public ReadOnly Property PlanActions(plan_date_id As Integer, action_type As Integer) As Collection(Of ClsPlanActions.PlanActionInfo)
         Get
-            Return Actions.Item(plan_date_id, action_type)
+            Return Actions.PlanActions(plan_date_id, action_type)
         End Get
     End Property
 
@@ -237,7 +237,7 @@ Public Class ClsPlanDates
         If drs.Count > 0 Then
             ' The actions of the date are removed first, so they are deleted together with it when
             ' saving.
-            Dim pas As Collection(Of ClsPlanActions.PlanActionInfo) = m_PlanActions.Item(plandateid)
+            Dim pas As Collection(Of ClsPlanActions.PlanActionInfo) = m_PlanActions.PlanActions(plandateid)
 
             For Each pa As ClsPlanActions.PlanActionInfo In pas
                 m_PlanActions.RemoveAction(plandateid, pa.ActionType, pa.ActionStartTime)

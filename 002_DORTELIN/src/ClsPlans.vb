@@ -58,7 +58,7 @@ Public Class ClsPlans
 
         Public ReadOnly Property PlanDates As Collection(Of ClsPlanDates.PlanDateInfo)
             Get
-                Return m_PlanDates.Item(Me.PlanID)
+                Return m_PlanDates.PlanDates(Me.PlanID)
             End Get
         End Property
 

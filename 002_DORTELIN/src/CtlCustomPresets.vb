@@ -511,7 +511,7 @@ Public Class CtlCustomPresets
             preset.PresetOrder = pb.Index
             ' The record is written back by preset name, overwriting the DB entry with the Tag
             ' copy.
-            G_Presets(preset.PresetName) = preset
+            G_Presets.Presets(preset.PresetName) = preset
         Next
         '   プリセットDBに保存
         G_Presets.SavePresets()

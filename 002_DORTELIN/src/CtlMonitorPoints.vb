@@ -869,13 +869,13 @@ Public Class CtlMonitorPoints
                 ' with it.
                 HCLogoutDevice(device.LoginID, errMsg)
 
-                Dim deviceplans As Collection(Of ClsPlans.PlanInfo) = G_Plans(device.DeviceID)
+                Dim deviceplans As Collection(Of ClsPlans.PlanInfo) = G_Plans.Plans(device.DeviceID)
                 For Each plan As ClsPlans.PlanInfo In deviceplans
                     G_Plans.RemovePlan(plan.DeviceID)
                 Next
                 G_Plans.SavePlans()
 
-                Dim deviceOSDs As Collection(Of SysONVIF.MediaConf.ClsOSD.OSDStructure) = G_OSDs(device.DeviceID)
+                Dim deviceOSDs As Collection(Of SysONVIF.MediaConf.ClsOSD.OSDStructure) = G_OSDs.OSDs(device.DeviceID)
                 For Each osd As SysONVIF.MediaConf.ClsOSD.OSDStructure In deviceOSDs
                     G_OSDs.Remove(device.DeviceID, osd)
                 Next

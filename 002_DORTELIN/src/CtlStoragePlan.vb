@@ -264,7 +264,7 @@ Public Class CtlStoragePlan
 
         ' Each row's Tag holds its PlanInfo. UpdatePlanEnabled reads PlanEnabled from the Tag, not
         ' from the grid, so Tag and cell must stay in step.
-        For Each plinfo As ClsPlans.PlanInfo In G_Plans(deviceid)
+        For Each plinfo As ClsPlans.PlanInfo In G_Plans.Plans(deviceid)
             Dim row As DataGridViewRow = CDgvPlans.AddNewRow()
             row.Cells(PlanColumnEnum.PlanID.ToString).Value = CStr(plinfo.PlanID)
             row.Cells(PlanColumnEnum.PlanName.ToString).Value = plinfo.PlanName
@@ -496,7 +496,7 @@ Public Class CtlStoragePlan
     ''' Keeps a day's slots contiguous. When an edited start or end time leaves a gap next to a
     ''' neighbour, a filler slot with interval -1 and an empty order is inserted to cover it.
     ''' </summary>
-    Private Sub CDgvActions0_CellInputCompleted(cell As DataGridViewCell, cancelled As Boolean, changed As Boolean)
+    Private Sub CDgvActions0_CellInputCompleted(cell As DataGridViewCell, cancelled As Boolean, changed As Boolean) Handles CDgvActions0.CellInputCompleted, CDgvActions1.CellInputCompleted
         If Not cell Is Nothing Then
             Dim grid As CtlDataGridViewEx
             Dim acttype As Integer
@@ -1121,7 +1121,7 @@ Public Class CtlStoragePlan
             Dim dates As Collection(Of ClsPlanDates.PlanDateInfo) = New Collection(Of ClsPlanDates.PlanDateInfo)
             Dim plandateinfo As New ClsPlanDates.PlanDateInfo
 
-            dates = G_Plans.GetPlanInfo(plid)(ClsPlans.PlanTypeEnum.Other)
+            dates = G_Plans.GetPlanInfo(plid).PlanDates(ClsPlans.PlanTypeEnum.Other)
             plandateinfo.PlanDateID = G_Plans.PlanDates.GetNewPlanDateID()
             plandateinfo.PlanID = plinfo.PlanID
             If dates.Count > 0 Then

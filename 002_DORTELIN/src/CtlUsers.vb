@@ -48,8 +48,8 @@ Public Class CtlUsers
                 ' The serial shown is the row index plus one, so row 0 shows "1".
                 .Cells(ColSerialNumber.Name).Value = CStr(ind + 1)
                 .Cells(ColUserID.Name).Value = clsUtility.DBStr2Disp(row.Item("user_id"))
-                .Cells(ColUsername.Name).Value = clsUtility.DBStr2Disp(row.Item("user_name"))
-                .Cells(ColPassword.Name).Value = clsUtility.DBStr2Disp(row.Item("user_pwd"))
+                .Cells(ColUsername.Name).Value = clsUtility.Base64ToStr(clsUtility.DBStr2Disp(row.Item("user_name")))
+                .Cells(ColPassword.Name).Value = clsUtility.Base64ToStr(clsUtility.DBStr2Disp(row.Item("user_pwd")))
             End With
         Next
     End Sub

@@ -1068,7 +1068,7 @@ Public Class FrmMain
         For Each deviceID As Integer In G_ConnectingDevices.Keys
             planInfo = G_Plans.GetPlanInfo(deviceID, True)
             If IsNothing(planInfo) = False Then
-                planDates = planInfo(planInfo.PlanType)
+                planDates = planInfo.PlanDates(planInfo.PlanType)
 
                 For Each planDateInfo In planDates
 
