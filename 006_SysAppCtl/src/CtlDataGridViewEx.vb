@@ -190,7 +190,7 @@ Public Class CtlDataGridViewEx
                         InputComboBox.DroppedDown = True
                         InputComboBox.Focus()
                     Case DataGridViewTextBoxColumnEx.InputModeEnum.DateBox, DataGridViewTextBoxColumnEx.InputModeEnum.DateTimeBox
-                        RemoveHandler InputTimeBox.ValueChanged, AddressOf InputTimeBox_ValueChanged
+                        RemoveHandler InputDateTimeBox.ValueChanged, AddressOf InputDateTimeBox_ValueChanged
                         InputDateTimeBox.Tag = cell
                         InputDateTimeBox.Left = Me.GetCellDisplayRectangle(c, r, False).X
                         InputDateTimeBox.Top = Me.GetCellDisplayRectangle(c, r, False).Y
@@ -215,7 +215,7 @@ Public Class CtlDataGridViewEx
                         End If
                         InputDateTimeBox.Visible = True
                         InputDateTimeBox.Focus()
-                        AddHandler InputTimeBox.ValueChanged, AddressOf InputTimeBox_ValueChanged
+                        AddHandler InputDateTimeBox.ValueChanged, AddressOf InputDateTimeBox_ValueChanged
                     Case DataGridViewTextBoxColumnEx.InputModeEnum.TimeBox
                         RemoveHandler InputTimeBox.ValueChanged, AddressOf InputTimeBox_ValueChanged
                         InputTimeBox.Tag = cell

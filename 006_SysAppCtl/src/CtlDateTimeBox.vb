@@ -11,6 +11,9 @@ Public Class CtlDateTimeBox
         DateOnly = 0
         TimeOnly = 1
         DateTime = 2
+        ' Names the screens' designers use.
+        DATE_ = DateOnly
+        DateAndTime = DateTime
     End Enum
     Private m_DateTimeStyleEnum As DateTimeStyleEnum
 

@@ -142,7 +142,8 @@ Partial Public Class CtlMaskedTextBox
         Set(ByVal value As String)
             ToolTip1.Tag = value
             ' Setting the text also shows the tooltip at once, not only on the next hover.
-            ToolTip1.Show(Tooltip, MaskedTextBox1)
+            ' Off a form (a designer's InitializeComponent) there is no window to show it in.
+            If MaskedTextBox1.TopLevelControl IsNot Nothing Then ToolTip1.Show(Tooltip, MaskedTextBox1)
         End Set
     End Property
 

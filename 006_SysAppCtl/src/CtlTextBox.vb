@@ -107,7 +107,8 @@ Public Class CtlTextBox
         Set(ByVal Value As String)
             ToolTip1.Tag = Value
             ' Setting the text shows the tooltip straight away.
-            ToolTip1.Show(Tooltip, Txt)
+            ' Off a form (a designer's InitializeComponent) there is no window to show it in.
+            If Txt.TopLevelControl IsNot Nothing Then ToolTip1.Show(Tooltip, Txt)
         End Set
     End Property
     Public Property SelectionStart() As Integer

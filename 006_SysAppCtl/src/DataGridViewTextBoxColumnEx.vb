@@ -16,6 +16,14 @@ Public Class DataGridViewTextBoxColumnEx
         DateTimeBox = 5
         CheckBox = 6
         DataGridViewEx = 7
+        ' Names the screens use for the same editors.
+        MinWidth = TextBox
+        Normal = TextBox
+        IsInteger = TextBox
+        General = TextBox
+        Alphanumeric = TextBox
+        Combox = ComboBox
+        [Date] = DateBox
     End Enum
     ''' <summary>
     ''' Created on first use of TextAlignment and installed as DefaultCellStyle.
