@@ -4,6 +4,8 @@ Imports SysLang
 Imports SysUtility
 Imports Xunit
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class BaseLibTests
 
     Private Shared Function NewFolder() As String
