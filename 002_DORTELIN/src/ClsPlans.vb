@@ -141,7 +141,7 @@ Public Class ClsPlans
 
     Public ReadOnly Property PlanDates(planid As Integer) As Collection(Of ClsPlanDates.PlanDateInfo)
         Get
-            Return m_PlanDates.Item(planid)
+            Return m_PlanDates.PlanDates(planid)
         End Get
     End Property
 
@@ -264,7 +264,7 @@ Public Class ClsPlans
         Dim drs() As DataRow = m_PlansDT.Select("plan_id=" & planid)
         If drs.Count > 0 Then
             ' The plan's dates are removed first so none are left pointing at a missing plan.
-            For Each pd In m_PlanDates.Item(CInt(planid))
+            For Each pd In m_PlanDates.PlanDates(CInt(planid))
                 m_PlanDates.RemovePlanDateInfo(pd.PlanDateID)
             Next
             ' Guard against adding the same key twice to the delete table, which also has plan_id

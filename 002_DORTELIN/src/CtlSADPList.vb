@@ -336,14 +336,14 @@ Public Class CtlSADPList
     Private Sub AllowToPassFW()
         ' The firewall manager is created late-bound from its ProgID, not through a typed
         ' constructor.
-        Dim fwMgr As INetFwMgr = CType(Activator.CreateInstance(Type.GetTypeFromProgID("HNetCfg.FwMgr")), INetFwMgr)
+        Dim fwMgr As INetFwMgr = CType(CreateObject("HNetCfg.FwMgr"), INetFwMgr)
         Dim authApp As INetFwAuthorizedApplication
         For Each app As INetFwAuthorizedApplication In fwMgr.LocalPolicy.CurrentProfile.AuthorizedApplications
             If UCase(app.ProcessImageFileName) = UCase(Application.ExecutablePath) Then
                 Return
             End If
         Next
-        authApp = CType(Activator.CreateInstance(Type.GetTypeFromProgID("HNetCfg.FwAuthorizedApplication")), INetFwAuthorizedApplication)
+        authApp = CType(CreateObject("HNetCfg.FwAuthorizedApplication"), INetFwAuthorizedApplication)
         authApp.Name = "DORTELIN"
         authApp.ProcessImageFileName = Application.ExecutablePath
         authApp.Enabled = True

@@ -391,6 +391,7 @@ Public Class FrmMain
     Private Sub LoadDeviceConfig(ByRef devInfo As ClsDBDevices.DBDeviceInfo)
         CtlDeviceConfig1.Init()
         CtlDeviceConfig1.Device = devInfo
+        CtlDeviceConfig1.LoginID = devInfo.LoginID
     End Sub
 
     ''' <summary>
