@@ -32,7 +32,7 @@ Partial Class CtlConfig
         Me.CCboRecordFormat = New SysAppCtl.CtlComboBox()
         Me.CCboRecordMode = New SysAppCtl.CtlComboBox()
         Me.CTxtRecordDuration = New SysAppCtl.CtlTextBox()
-        Me.CChkRecordOverwrite = New SysAppCtl.CtlCheckBox()
+        Me.ChkRecordOverwrite = New System.Windows.Forms.CheckBox()
         Me.GrpPresets = New System.Windows.Forms.GroupBox()
         Me.CtlCustomPresets1 = New DORTELIN.CtlCustomPresets()
         Me.BtnPresetAdd = New System.Windows.Forms.Button()
@@ -58,7 +58,7 @@ Partial Class CtlConfig
         Me.GrpClient.Controls.Add(Me.CCboRecordFormat)
         Me.GrpClient.Controls.Add(Me.CCboRecordMode)
         Me.GrpClient.Controls.Add(Me.CTxtRecordDuration)
-        Me.GrpClient.Controls.Add(Me.CChkRecordOverwrite)
+        Me.GrpClient.Controls.Add(Me.ChkRecordOverwrite)
         Me.GrpClient.Location = New System.Drawing.Point(6, 6)
         Me.GrpClient.Name = "GrpClient"
         Me.GrpClient.Size = New System.Drawing.Size(440, 300)
@@ -298,27 +298,15 @@ Partial Class CtlConfig
         Me.CTxtRecordDuration.TextFont = New System.Drawing.Font("宋体", 9.0!)
         Me.CTxtRecordDuration.TextFormat = SysAppCtl.ModAppCtl.TextFormatEnum.Int
         '
-        'CChkRecordOverwrite
+        'ChkRecordOverwrite
         '
-        Me.CChkRecordOverwrite.CaptionL = "覆盖录像"
-        Me.CChkRecordOverwrite.CaptionLAlign = System.Drawing.ContentAlignment.MiddleRight
-        Me.CChkRecordOverwrite.CaptionLBackColor = System.Drawing.SystemColors.Control
-        Me.CChkRecordOverwrite.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.CChkRecordOverwrite.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CChkRecordOverwrite.CaptionLWidth = 100
-        Me.CChkRecordOverwrite.CaptionR = ""
-        Me.CChkRecordOverwrite.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
-        Me.CChkRecordOverwrite.CaptionRBackColor = System.Drawing.SystemColors.Control
-        Me.CChkRecordOverwrite.CaptionRBorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.CChkRecordOverwrite.CaptionRForeColor = System.Drawing.SystemColors.ControlText
-        Me.CChkRecordOverwrite.CaptionRWidth = 0
-        Me.CChkRecordOverwrite.Checked = False
-        Me.CChkRecordOverwrite.Font = New System.Drawing.Font("宋体", 9.0!)
-        Me.CChkRecordOverwrite.HighlightFocused = False
-        Me.CChkRecordOverwrite.Location = New System.Drawing.Point(8, 263)
-        Me.CChkRecordOverwrite.Name = "CChkRecordOverwrite"
-        Me.CChkRecordOverwrite.Size = New System.Drawing.Size(115, 21)
-        Me.CChkRecordOverwrite.TabIndex = 9
+        Me.ChkRecordOverwrite.AutoSize = True
+        Me.ChkRecordOverwrite.Location = New System.Drawing.Point(111, 266)
+        Me.ChkRecordOverwrite.Name = "ChkRecordOverwrite"
+        Me.ChkRecordOverwrite.Size = New System.Drawing.Size(72, 16)
+        Me.ChkRecordOverwrite.TabIndex = 9
+        Me.ChkRecordOverwrite.Text = "覆盖录像"
+        Me.ChkRecordOverwrite.UseVisualStyleBackColor = True
         '
         'GrpPresets
         '
@@ -371,7 +359,7 @@ Partial Class CtlConfig
         Me.CTxtPresetValue.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtPresetValue.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtPresetValue.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtPresetValue.CaptionLWidth = 60
+        Me.CTxtPresetValue.CaptionLWidth = 80
         Me.CTxtPresetValue.CaptionR = ""
         Me.CTxtPresetValue.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtPresetValue.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -399,7 +387,7 @@ Partial Class CtlConfig
         Me.CTxtPresetTooltip.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtPresetTooltip.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtPresetTooltip.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtPresetTooltip.CaptionLWidth = 60
+        Me.CTxtPresetTooltip.CaptionLWidth = 80
         Me.CTxtPresetTooltip.CaptionR = ""
         Me.CTxtPresetTooltip.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtPresetTooltip.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -427,7 +415,7 @@ Partial Class CtlConfig
         Me.CCboPresetImage.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CCboPresetImage.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CCboPresetImage.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CCboPresetImage.CaptionLWidth = 60
+        Me.CCboPresetImage.CaptionLWidth = 80
         Me.CCboPresetImage.CaptionR = ""
         Me.CCboPresetImage.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CCboPresetImage.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -488,7 +476,7 @@ Partial Class CtlConfig
     Friend WithEvents CCboRecordFormat As SysAppCtl.CtlComboBox
     Friend WithEvents CCboRecordMode As SysAppCtl.CtlComboBox
     Friend WithEvents CTxtRecordDuration As SysAppCtl.CtlTextBox
-    Friend WithEvents CChkRecordOverwrite As SysAppCtl.CtlCheckBox
+    Friend WithEvents ChkRecordOverwrite As System.Windows.Forms.CheckBox
     Friend WithEvents GrpPresets As System.Windows.Forms.GroupBox
     Friend WithEvents CtlCustomPresets1 As DORTELIN.CtlCustomPresets
     Friend WithEvents BtnPresetAdd As System.Windows.Forms.Button

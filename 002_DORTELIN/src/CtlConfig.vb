@@ -66,7 +66,7 @@ Public Class CtlConfig
             CCboRecordMode.UpdateItemText(CStr(i), G_LangWK.GetUnit("controls").GetUnit("ctlconfig").GetUnit("CCboRecordMode").GetUnit(CStr(i)).GetText)
         Next
         SetRecordDurationCaption()
-        CChkRecordOverwrite.CaptionL = G_LangWK.GetUnit("controls").GetUnit("ctlconfig").GetUnit("CChkRecordOverwrite").GetText
+        ChkRecordOverwrite.Text = G_LangWK.GetUnit("controls").GetUnit("ctlconfig").GetUnit("ChkRecordOverwrite").GetText
         GrpPresets.Text = G_LangWK.GetUnit("controls").GetUnit("ctlconfig").GetUnit("GrpPresets").GetText
         BtnPresetAdd.Text = G_LangWK.GetUnit("controls").GetUnit("ctlconfig").GetUnit("BtnPresetAdd").GetText
         BtnPresetRemove.Text = G_LangWK.GetUnit("controls").GetUnit("ctlconfig").GetUnit("BtnPresetRemove").GetText
@@ -96,7 +96,7 @@ Public Class CtlConfig
         Else
             CTxtRecordDuration.Text = CStr(G_Config.RecordDuration)
         End If
-        CChkRecordOverwrite.Checked = (G_Config.RecordOverwrite = 1)
+        ChkRecordOverwrite.Checked = (G_Config.RecordOverwrite = 1)
     End Sub
 
     Private Sub SaveConfig()
@@ -120,7 +120,7 @@ Public Class CtlConfig
         Else
             G_Config.RecordDuration = CLng(Val(CTxtRecordDuration.Text))
         End If
-        G_Config.RecordOverwrite = IIf(CChkRecordOverwrite.Checked, 1, 0)
+        G_Config.RecordOverwrite = IIf(ChkRecordOverwrite.Checked, 1, 0)
         G_Config.SaveConfig()
 
         ' The SDK cuts recordings at the size it was given at start-up; give it the new one as

@@ -30,7 +30,7 @@ Partial Class CtlDeviceInfo
         Me.CTxtFirmwareVersion = New SysAppCtl.CtlTextBox()
         Me.CTxtHardwareVersion = New SysAppCtl.CtlTextBox()
         Me.CTxtChannelNum = New SysAppCtl.CtlTextBox()
-        Me.CChkRecycleRecord = New SysAppCtl.CtlCheckBox()
+        Me.ChkRecycleRecord = New System.Windows.Forms.CheckBox()
         Me.SuspendLayout()
         '
         'CTxtDeviceName
@@ -40,7 +40,7 @@ Partial Class CtlDeviceInfo
         Me.CTxtDeviceName.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtDeviceName.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtDeviceName.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtDeviceName.CaptionLWidth = 90
+        Me.CTxtDeviceName.CaptionLWidth = 110
         Me.CTxtDeviceName.CaptionR = ""
         Me.CTxtDeviceName.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtDeviceName.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -68,7 +68,7 @@ Partial Class CtlDeviceInfo
         Me.CTxtDeviceNo.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtDeviceNo.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtDeviceNo.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtDeviceNo.CaptionLWidth = 90
+        Me.CTxtDeviceNo.CaptionLWidth = 110
         Me.CTxtDeviceNo.CaptionR = ""
         Me.CTxtDeviceNo.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtDeviceNo.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -96,7 +96,7 @@ Partial Class CtlDeviceInfo
         Me.CTxtManufacturer.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtManufacturer.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtManufacturer.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtManufacturer.CaptionLWidth = 90
+        Me.CTxtManufacturer.CaptionLWidth = 110
         Me.CTxtManufacturer.CaptionR = ""
         Me.CTxtManufacturer.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtManufacturer.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -124,7 +124,7 @@ Partial Class CtlDeviceInfo
         Me.CTxtModel.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtModel.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtModel.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtModel.CaptionLWidth = 90
+        Me.CTxtModel.CaptionLWidth = 110
         Me.CTxtModel.CaptionR = ""
         Me.CTxtModel.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtModel.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -152,7 +152,7 @@ Partial Class CtlDeviceInfo
         Me.CTxtSerialNumber.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtSerialNumber.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtSerialNumber.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtSerialNumber.CaptionLWidth = 90
+        Me.CTxtSerialNumber.CaptionLWidth = 110
         Me.CTxtSerialNumber.CaptionR = ""
         Me.CTxtSerialNumber.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtSerialNumber.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -180,7 +180,7 @@ Partial Class CtlDeviceInfo
         Me.CTxtFirmwareVersion.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtFirmwareVersion.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtFirmwareVersion.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtFirmwareVersion.CaptionLWidth = 90
+        Me.CTxtFirmwareVersion.CaptionLWidth = 110
         Me.CTxtFirmwareVersion.CaptionR = ""
         Me.CTxtFirmwareVersion.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtFirmwareVersion.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -208,7 +208,7 @@ Partial Class CtlDeviceInfo
         Me.CTxtHardwareVersion.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtHardwareVersion.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtHardwareVersion.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtHardwareVersion.CaptionLWidth = 90
+        Me.CTxtHardwareVersion.CaptionLWidth = 110
         Me.CTxtHardwareVersion.CaptionR = ""
         Me.CTxtHardwareVersion.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtHardwareVersion.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -236,7 +236,7 @@ Partial Class CtlDeviceInfo
         Me.CTxtChannelNum.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtChannelNum.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtChannelNum.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtChannelNum.CaptionLWidth = 90
+        Me.CTxtChannelNum.CaptionLWidth = 110
         Me.CTxtChannelNum.CaptionR = ""
         Me.CTxtChannelNum.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtChannelNum.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -257,32 +257,20 @@ Partial Class CtlDeviceInfo
         Me.CTxtChannelNum.TextFont = New System.Drawing.Font("宋体", 9.0!)
         Me.CTxtChannelNum.TextFormat = SysAppCtl.ModAppCtl.TextFormatEnum.General
         '
-        'CChkRecycleRecord
+        'ChkRecycleRecord
         '
-        Me.CChkRecycleRecord.CaptionL = "循环录像"
-        Me.CChkRecycleRecord.CaptionLAlign = System.Drawing.ContentAlignment.MiddleRight
-        Me.CChkRecycleRecord.CaptionLBackColor = System.Drawing.SystemColors.Control
-        Me.CChkRecycleRecord.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.CChkRecycleRecord.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CChkRecycleRecord.CaptionLWidth = 90
-        Me.CChkRecycleRecord.CaptionR = ""
-        Me.CChkRecycleRecord.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
-        Me.CChkRecycleRecord.CaptionRBackColor = System.Drawing.SystemColors.Control
-        Me.CChkRecycleRecord.CaptionRBorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.CChkRecycleRecord.CaptionRForeColor = System.Drawing.SystemColors.ControlText
-        Me.CChkRecycleRecord.CaptionRWidth = 0
-        Me.CChkRecycleRecord.Checked = False
-        Me.CChkRecycleRecord.Font = New System.Drawing.Font("宋体", 9.0!)
-        Me.CChkRecycleRecord.HighlightFocused = False
-        Me.CChkRecycleRecord.Location = New System.Drawing.Point(262, 87)
-        Me.CChkRecycleRecord.Name = "CChkRecycleRecord"
-        Me.CChkRecycleRecord.Size = New System.Drawing.Size(105, 21)
-        Me.CChkRecycleRecord.TabIndex = 8
+        Me.ChkRecycleRecord.AutoSize = True
+        Me.ChkRecycleRecord.Location = New System.Drawing.Point(375, 90)
+        Me.ChkRecycleRecord.Name = "ChkRecycleRecord"
+        Me.ChkRecycleRecord.Size = New System.Drawing.Size(72, 16)
+        Me.ChkRecycleRecord.TabIndex = 8
+        Me.ChkRecycleRecord.Text = "循环录像"
+        Me.ChkRecycleRecord.UseVisualStyleBackColor = True
         '
         'CtlDeviceInfo
         '
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
-        Me.Controls.Add(Me.CChkRecycleRecord)
+        Me.Controls.Add(Me.ChkRecycleRecord)
         Me.Controls.Add(Me.CTxtChannelNum)
         Me.Controls.Add(Me.CTxtHardwareVersion)
         Me.Controls.Add(Me.CTxtFirmwareVersion)
@@ -305,5 +293,5 @@ Partial Class CtlDeviceInfo
     Friend WithEvents CTxtFirmwareVersion As SysAppCtl.CtlTextBox
     Friend WithEvents CTxtHardwareVersion As SysAppCtl.CtlTextBox
     Friend WithEvents CTxtChannelNum As SysAppCtl.CtlTextBox
-    Friend WithEvents CChkRecycleRecord As SysAppCtl.CtlCheckBox
+    Friend WithEvents ChkRecycleRecord As System.Windows.Forms.CheckBox
 End Class

@@ -15,7 +15,7 @@ Public Class CtlDeviceInfo
         CTxtFirmwareVersion.Text = ""
         CTxtHardwareVersion.Text = ""
         CTxtChannelNum.Text = ""
-        CChkRecycleRecord.Checked = False
+        ChkRecycleRecord.Checked = False
         SetLang()
     End Sub
 
@@ -28,7 +28,7 @@ Public Class CtlDeviceInfo
         CTxtFirmwareVersion.CaptionL = G_LangWK.GetUnit("controls").GetUnit("ctldeviceinfo").GetUnit("CTxtFirmwareVersion").GetText
         CTxtHardwareVersion.CaptionL = G_LangWK.GetUnit("controls").GetUnit("ctldeviceinfo").GetUnit("CTxtHardwareVersion").GetText
         CTxtChannelNum.CaptionL = G_LangWK.GetUnit("controls").GetUnit("ctldeviceinfo").GetUnit("CTxtChannelNum").GetText
-        CChkRecycleRecord.CaptionL = G_LangWK.GetUnit("controls").GetUnit("ctldeviceinfo").GetUnit("CChkRecycleRecord").GetText
+        ChkRecycleRecord.Text = G_LangWK.GetUnit("controls").GetUnit("ctldeviceinfo").GetUnit("ChkRecycleRecord").GetText
     End Sub
 
     Public Sub LoadDeviceInfo(devInfo As ClsDBDevices.DBDeviceInfo)
@@ -61,7 +61,7 @@ Public Class CtlDeviceInfo
                 Format((devCfg.dwSoftwareBuildDate >> 8) And &HFF, "00") & Format(devCfg.dwSoftwareBuildDate And &HFF, "00")
             CTxtHardwareVersion.Text = "0x" & Hex(devCfg.dwHardwareVersion)
             CTxtChannelNum.Text = CInt(devCfg.byChanNum) + CInt(devCfg.byIPChanNum)
-            CChkRecycleRecord.Checked = (devCfg.dwRecycleRecord = 1)
+            ChkRecycleRecord.Checked = (devCfg.dwRecycleRecord = 1)
         End If
     End Sub
 
@@ -74,7 +74,7 @@ Public Class CtlDeviceInfo
         If GetDeviceConfig(loginID, devCfg) Then
             devCfg.sDVRName = CTxtDeviceName.Text.Trim
             devCfg.dwDVRID = CUInt(Val(CTxtDeviceNo.Text))
-            devCfg.dwRecycleRecord = IIf(CChkRecycleRecord.Checked, 1, 0)
+            devCfg.dwRecycleRecord = IIf(ChkRecycleRecord.Checked, 1, 0)
             Dim dwSize As Integer = Marshal.SizeOf(devCfg)
             Dim ptrCfg As IntPtr = Marshal.AllocHGlobal(dwSize)
             Marshal.StructureToPtr(devCfg, ptrCfg, False)

@@ -27,7 +27,7 @@ Partial Class CtlDeviceNetwork
         Me.CTxtGateway = New SysAppCtl.CtlTextBox()
         Me.CTxtDNS1 = New SysAppCtl.CtlTextBox()
         Me.CTxtDNS2 = New SysAppCtl.CtlTextBox()
-        Me.CChkDHCP = New SysAppCtl.CtlCheckBox()
+        Me.ChkDHCP = New System.Windows.Forms.CheckBox()
         Me.CTxtHostname = New SysAppCtl.CtlTextBox()
         Me.CTxtMACAddress = New SysAppCtl.CtlTextBox()
         Me.CTxtMTU = New SysAppCtl.CtlTextBox()
@@ -42,7 +42,7 @@ Partial Class CtlDeviceNetwork
         Me.CTxtIPAddress.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtIPAddress.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtIPAddress.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtIPAddress.CaptionLWidth = 90
+        Me.CTxtIPAddress.CaptionLWidth = 110
         Me.CTxtIPAddress.CaptionR = ""
         Me.CTxtIPAddress.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtIPAddress.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -70,7 +70,7 @@ Partial Class CtlDeviceNetwork
         Me.CTxtSubnetMask.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtSubnetMask.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtSubnetMask.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtSubnetMask.CaptionLWidth = 90
+        Me.CTxtSubnetMask.CaptionLWidth = 110
         Me.CTxtSubnetMask.CaptionR = ""
         Me.CTxtSubnetMask.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtSubnetMask.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -98,7 +98,7 @@ Partial Class CtlDeviceNetwork
         Me.CTxtGateway.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtGateway.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtGateway.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtGateway.CaptionLWidth = 90
+        Me.CTxtGateway.CaptionLWidth = 110
         Me.CTxtGateway.CaptionR = ""
         Me.CTxtGateway.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtGateway.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -126,7 +126,7 @@ Partial Class CtlDeviceNetwork
         Me.CTxtDNS1.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtDNS1.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtDNS1.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtDNS1.CaptionLWidth = 90
+        Me.CTxtDNS1.CaptionLWidth = 110
         Me.CTxtDNS1.CaptionR = ""
         Me.CTxtDNS1.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtDNS1.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -154,7 +154,7 @@ Partial Class CtlDeviceNetwork
         Me.CTxtDNS2.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtDNS2.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtDNS2.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtDNS2.CaptionLWidth = 90
+        Me.CTxtDNS2.CaptionLWidth = 110
         Me.CTxtDNS2.CaptionR = ""
         Me.CTxtDNS2.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtDNS2.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -175,27 +175,15 @@ Partial Class CtlDeviceNetwork
         Me.CTxtDNS2.TextFont = New System.Drawing.Font("宋体", 9.0!)
         Me.CTxtDNS2.TextFormat = SysAppCtl.ModAppCtl.TextFormatEnum.General
         '
-        'CChkDHCP
+        'ChkDHCP
         '
-        Me.CChkDHCP.CaptionL = "DHCP"
-        Me.CChkDHCP.CaptionLAlign = System.Drawing.ContentAlignment.MiddleRight
-        Me.CChkDHCP.CaptionLBackColor = System.Drawing.SystemColors.Control
-        Me.CChkDHCP.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.CChkDHCP.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CChkDHCP.CaptionLWidth = 90
-        Me.CChkDHCP.CaptionR = ""
-        Me.CChkDHCP.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
-        Me.CChkDHCP.CaptionRBackColor = System.Drawing.SystemColors.Control
-        Me.CChkDHCP.CaptionRBorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.CChkDHCP.CaptionRForeColor = System.Drawing.SystemColors.ControlText
-        Me.CChkDHCP.CaptionRWidth = 0
-        Me.CChkDHCP.Checked = False
-        Me.CChkDHCP.Font = New System.Drawing.Font("宋体", 9.0!)
-        Me.CChkDHCP.HighlightFocused = False
-        Me.CChkDHCP.Location = New System.Drawing.Point(6, 141)
-        Me.CChkDHCP.Name = "CChkDHCP"
-        Me.CChkDHCP.Size = New System.Drawing.Size(105, 21)
-        Me.CChkDHCP.TabIndex = 5
+        Me.ChkDHCP.AutoSize = True
+        Me.ChkDHCP.Location = New System.Drawing.Point(119, 144)
+        Me.ChkDHCP.Name = "ChkDHCP"
+        Me.ChkDHCP.Size = New System.Drawing.Size(48, 16)
+        Me.ChkDHCP.TabIndex = 5
+        Me.ChkDHCP.Text = "DHCP"
+        Me.ChkDHCP.UseVisualStyleBackColor = True
         '
         'CTxtHostname
         '
@@ -204,7 +192,7 @@ Partial Class CtlDeviceNetwork
         Me.CTxtHostname.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtHostname.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtHostname.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtHostname.CaptionLWidth = 90
+        Me.CTxtHostname.CaptionLWidth = 110
         Me.CTxtHostname.CaptionR = ""
         Me.CTxtHostname.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtHostname.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -232,7 +220,7 @@ Partial Class CtlDeviceNetwork
         Me.CTxtMACAddress.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtMACAddress.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtMACAddress.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtMACAddress.CaptionLWidth = 90
+        Me.CTxtMACAddress.CaptionLWidth = 110
         Me.CTxtMACAddress.CaptionR = ""
         Me.CTxtMACAddress.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtMACAddress.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -260,7 +248,7 @@ Partial Class CtlDeviceNetwork
         Me.CTxtMTU.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtMTU.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtMTU.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtMTU.CaptionLWidth = 90
+        Me.CTxtMTU.CaptionLWidth = 110
         Me.CTxtMTU.CaptionR = ""
         Me.CTxtMTU.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtMTU.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -288,7 +276,7 @@ Partial Class CtlDeviceNetwork
         Me.CTxtDevicePort.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtDevicePort.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtDevicePort.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtDevicePort.CaptionLWidth = 90
+        Me.CTxtDevicePort.CaptionLWidth = 110
         Me.CTxtDevicePort.CaptionR = ""
         Me.CTxtDevicePort.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtDevicePort.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -316,7 +304,7 @@ Partial Class CtlDeviceNetwork
         Me.CTxtHttpPort.CaptionLBackColor = System.Drawing.SystemColors.Control
         Me.CTxtHttpPort.CaptionLBorderStyle = System.Windows.Forms.BorderStyle.None
         Me.CTxtHttpPort.CaptionLForeColor = System.Drawing.SystemColors.ControlText
-        Me.CTxtHttpPort.CaptionLWidth = 90
+        Me.CTxtHttpPort.CaptionLWidth = 110
         Me.CTxtHttpPort.CaptionR = ""
         Me.CTxtHttpPort.CaptionRAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.CTxtHttpPort.CaptionRBackColor = System.Drawing.SystemColors.Control
@@ -345,7 +333,7 @@ Partial Class CtlDeviceNetwork
         Me.Controls.Add(Me.CTxtMTU)
         Me.Controls.Add(Me.CTxtMACAddress)
         Me.Controls.Add(Me.CTxtHostname)
-        Me.Controls.Add(Me.CChkDHCP)
+        Me.Controls.Add(Me.ChkDHCP)
         Me.Controls.Add(Me.CTxtDNS2)
         Me.Controls.Add(Me.CTxtDNS1)
         Me.Controls.Add(Me.CTxtGateway)
@@ -362,7 +350,7 @@ Partial Class CtlDeviceNetwork
     Friend WithEvents CTxtGateway As SysAppCtl.CtlTextBox
     Friend WithEvents CTxtDNS1 As SysAppCtl.CtlTextBox
     Friend WithEvents CTxtDNS2 As SysAppCtl.CtlTextBox
-    Friend WithEvents CChkDHCP As SysAppCtl.CtlCheckBox
+    Friend WithEvents ChkDHCP As System.Windows.Forms.CheckBox
     Friend WithEvents CTxtHostname As SysAppCtl.CtlTextBox
     Friend WithEvents CTxtMACAddress As SysAppCtl.CtlTextBox
     Friend WithEvents CTxtMTU As SysAppCtl.CtlTextBox

@@ -13,7 +13,7 @@ Public Class CtlDeviceNetwork
         CTxtGateway.Text = ""
         CTxtDNS1.Text = ""
         CTxtDNS2.Text = ""
-        CChkDHCP.Checked = False
+        ChkDHCP.Checked = False
         CTxtHostname.Text = ""
         CTxtMACAddress.Text = ""
         CTxtMTU.Text = ""
@@ -28,7 +28,7 @@ Public Class CtlDeviceNetwork
         CTxtGateway.CaptionL = G_LangWK.GetUnit("controls").GetUnit("ctldevicenetwork").GetUnit("CTxtGateway").GetText
         CTxtDNS1.CaptionL = G_LangWK.GetUnit("controls").GetUnit("ctldevicenetwork").GetUnit("CTxtDNS1").GetText
         CTxtDNS2.CaptionL = G_LangWK.GetUnit("controls").GetUnit("ctldevicenetwork").GetUnit("CTxtDNS2").GetText
-        CChkDHCP.CaptionL = G_LangWK.GetUnit("controls").GetUnit("ctldevicenetwork").GetUnit("CChkDHCP").GetText
+        ChkDHCP.Text = G_LangWK.GetUnit("controls").GetUnit("ctldevicenetwork").GetUnit("ChkDHCP").GetText
         CTxtHostname.CaptionL = G_LangWK.GetUnit("controls").GetUnit("ctldevicenetwork").GetUnit("CTxtHostname").GetText
         CTxtMACAddress.CaptionL = G_LangWK.GetUnit("controls").GetUnit("ctldevicenetwork").GetUnit("CTxtMACAddress").GetText
         CTxtMTU.CaptionL = G_LangWK.GetUnit("controls").GetUnit("ctldevicenetwork").GetUnit("CTxtMTU").GetText
@@ -46,7 +46,7 @@ Public Class CtlDeviceNetwork
                 CTxtGateway.Text = .NetworkGateway.IPv4Address
                 CTxtIPAddress.Text = .NetworkInterfaces.IPv4.Address
                 CTxtSubnetMask.Text = PrefixLengthToMask(.NetworkInterfaces.IPv4.PrefixLength)
-                CChkDHCP.Checked = .NetworkInterfaces.IPv4.DHCP
+                ChkDHCP.Checked = .NetworkInterfaces.IPv4.DHCP
                 CTxtMACAddress.Text = .NetworkInterfaces.Info.HwAddress
                 CTxtMTU.Text = .NetworkInterfaces.Info.MTU
                 ' Protocol keys are upper-cased names.
@@ -71,7 +71,7 @@ Public Class CtlDeviceNetwork
             CTxtDNS1.Text = netCfg.struDnsServer1IpAddr.sIpV4
             CTxtDNS2.Text = netCfg.struDnsServer2IpAddr.sIpV4
             CTxtHttpPort.Text = netCfg.wHttpPortNo
-            CChkDHCP.Checked = (netCfg.byUseDhcp = 1)
+            ChkDHCP.Checked = (netCfg.byUseDhcp = 1)
         End If
     End Sub
 
@@ -90,7 +90,7 @@ Public Class CtlDeviceNetwork
             netCfg.struDnsServer1IpAddr.sIpV4 = CTxtDNS1.Text.Trim
             netCfg.struDnsServer2IpAddr.sIpV4 = CTxtDNS2.Text.Trim
             netCfg.wHttpPortNo = CUShort(Val(CTxtHttpPort.Text))
-            netCfg.byUseDhcp = IIf(CChkDHCP.Checked, 1, 0)
+            netCfg.byUseDhcp = IIf(ChkDHCP.Checked, 1, 0)
             Dim dwSize As Integer = Marshal.SizeOf(netCfg)
             Dim ptrCfg As IntPtr = Marshal.AllocHGlobal(dwSize)
             Marshal.StructureToPtr(netCfg, ptrCfg, False)

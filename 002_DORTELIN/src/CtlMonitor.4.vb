@@ -81,6 +81,7 @@ Partial Public Class CtlMonitor
         m_IsDelayPreviewing = True
 
         LblCountBackwards.Text = CStr(delayTime)
+        LblCountBackwards.SetBounds(0, 0, Me.Width, Me.Height)
         LblCountBackwards.Visible = True
         LblCountBackwards.BringToFront()
         LblDelayText.Text = Replace(m_DelayText, "#x#", CStr(delayTime))
@@ -419,6 +420,7 @@ Partial Public Class CtlMonitor
         m_SwVideo = Stopwatch.StartNew()
         LblRecText.Text = "00:00"
         PicRecFlag.Image = ILstMonitor.Images("record")
+        PlRecFlag.Left = Me.Width - PlRecFlag.Width - 3
         PlRecFlag.Visible = True
         PlRecFlag.BringToFront()
         TmrRecord.Enabled = True
@@ -699,11 +701,13 @@ Partial Public Class CtlMonitor
             Next
         End If
 
-        ' Empty boxes for new texts, stacked down the left side.
+        ' Empty boxes for new texts, stacked up the left side from above the button panel.
+        Dim emptyCount As Integer = 0
         Do While boxes.Count < OSD_TEXT_MAX
             Dim box As CtlCheckBox = NewOSDCheckBox(CStr(boxes.Count + 1), 0)
+            emptyCount += 1
             box.Left = 4
-            box.Top = 50 + (boxes.Count Mod 8) * (box.Height + 2)
+            box.Top = Math.Max(0, Me.Height - PlButton.Height - emptyCount * (box.Height + 2))
             boxes.Add(box)
         Loop
         If m_CChkOSDDate.Tag Is Nothing Then
@@ -849,7 +853,15 @@ Partial Public Class CtlMonitor
 #End Region
 
 #Region "Tile state: selection, full screen, language"
+    ''' <summary>
+    ''' The red frame of the selected tile. Hidden controls may miss their anchoring while the tile
+    ''' is resized, so these and the other panels shown on demand are placed before they show.
+    ''' </summary>
     Public Sub SetSelectedFlag(ByVal isSelected As Boolean)
+        LblLeft.SetBounds(0, 0, 2, Me.Height)
+        LblRight.SetBounds(Me.Width - 2, 0, 2, Me.Height)
+        LblTop.SetBounds(0, 0, Me.Width, 2)
+        LblBottom.SetBounds(0, Me.Height - 2, Me.Width, 2)
         For Each lbl As Label In New Label() {LblLeft, LblRight, LblTop, LblBottom}
             lbl.Visible = isSelected
             If isSelected Then lbl.BringToFront()
@@ -960,6 +972,7 @@ Partial Public Class CtlMonitor
     Private Sub TsmiRecordSaveAs_Click(sender As Object, e As EventArgs) Handles TsmiRecordSaveAs.Click, LblRecordSaveAs.Click
         If m_PlayHandle < 0 Then Return
         CTxtRecSaveAs.Text = m_DevInfo.DeviceName & "_" & Format(Now, "yyyyMMddHHmmss")
+        PlRecSaveAsUI.SetBounds(3, Me.Height - PlRecSaveAsUI.Height, Me.Width - 6, PlRecSaveAsUI.Height)
         PlRecSaveAsUI.Visible = True
         PlRecSaveAsUI.BringToFront()
         CTxtRecSaveAs.Focus()
@@ -1083,6 +1096,7 @@ Partial Public Class CtlMonitor
         TmrIsShowButton.Enabled = False
         Dim show As Boolean = m_IsShowButton AndAlso m_PlayHandle >= 0 AndAlso Not PlOSDInfoButton.Visible AndAlso Not PlRecSaveAsUI.Visible
         If PlButton.Visible <> show Then
+            If show Then PlButton.SetBounds(3, Me.Height - PlButton.Height, Me.Width - 6, PlButton.Height)
             PlButton.Visible = show
             If show Then PlButton.BringToFront()
         End If
