@@ -54,6 +54,7 @@ Public Class ClsDBUsers
             row(UserDataColumnsEnum.user_ans.ToString) = userinfo.Answer
             If G_DBWorker.InsertRow(row) Then
                 UsersDT.Rows.Add(row)
+                row.AcceptChanges()
                 Return True
             Else
                 Return False

@@ -211,7 +211,6 @@ Public Class CtlUserInfo
                 End If
             ElseIf UserInfoDisplayMode = UserInfoDisplayModeEnum.Login Then
                 If Username = G_SuperUser.Username AndAlso (Password = "<SUPERUSER_PASSWORD>" OrElse Password = G_SuperUser.Password) Then
-                    G_SuperUser = New ClsDBUsers.DBUserInfo
                     G_SuperUser.Password = Password
                     UserInfo = G_SuperUser
                 ElseIf G_Users.ContainsUsername(Username) Then

@@ -1,0 +1,185 @@
+Imports System.IO
+Imports DORTELIN
+Imports Xunit
+
+''' <summary>
+''' Starts the program through its own Sub Main on a fresh data folder and works its windows as a
+''' user would: each step runs on the UI thread from a timer, again on every tick until it returns
+''' True. Steps that open a modal window post their click (Click), so that the next steps run
+''' inside that window's loop. Needs a display (xvfb-run) and the stand-ins of stubs/.
+''' </summary>
+Public Module ProgramHelper
+    Private ReadOnly m_Bin As String = AppContext.BaseDirectory
+
+    ''' <summary>
+    ''' The repository's folder, found upward from the test output.
+    ''' </summary>
+    Public Function RepoDir() As String
+        Dim dir = New DirectoryInfo(m_Bin)
+        While Not Directory.Exists(Path.Combine(dir.FullName, "stubs"))
+            dir = dir.Parent
+        End While
+        Return dir.FullName
+    End Function
+
+    ''' <summary>
+    ''' A fresh copy of the Data folder that ships with the program (table scripts, lang.db), set as
+    ''' the folder where Main looks; data.db does not exist yet, as on a first start.
+    ''' </summary>
+    Public Function NewDataDir() As String
+        Dim src = Path.Combine(RepoDir(), "002_DORTELIN", "src", "bin", "Debug", "Data")
+        Dim dir = Path.Combine(Path.GetTempPath(), "dortelin-tests", Guid.NewGuid().ToString("N"), "Data")
+        For Each f In Directory.GetFiles(src, "*", SearchOption.AllDirectories)
+            If f.EndsWith("data.db") OrElse f.Contains(Path.DirectorySeparatorChar & "Logs" & Path.DirectorySeparatorChar) Then Continue For
+            Dim target = Path.Combine(dir, f.Substring(src.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(target))
+            File.Copy(f, target)
+        Next
+        G_DataDirPath = dir
+        Return dir
+    End Function
+
+    ''' <summary>
+    ''' Runs Main until its main window closes (or the login is cancelled), working through the steps;
+    ''' fails when a step waits longer than the timeout.
+    ''' </summary>
+    Public Sub RunMain(timeoutSeconds As Integer, ParamArray steps() As Func(Of Boolean))
+        Dim scDir = Path.Combine(RepoDir(), "stubs", "sc", "bin", "Debug")
+        If Not Environment.GetEnvironmentVariable("PATH").StartsWith(scDir) Then
+            Environment.SetEnvironmentVariable("PATH", scDir & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
+        End If
+        Dim i = 0
+        Dim busy = False
+        Dim failure As String = Nothing
+        Dim started = Date.Now
+        Dim tmr As New Timer With {.Interval = 150}
+        AddHandler tmr.Tick,
+            Sub()
+                If busy OrElse i >= steps.Length Then Return
+                busy = True
+                Try
+                    If steps(i)() Then
+                        i += 1
+                        started = Date.Now
+                    ElseIf (Date.Now - started).TotalSeconds > timeoutSeconds Then
+                        failure = "step " & i & " timed out"
+                    End If
+                Catch ex As Exception
+                    failure = "step " & i & ": " & ex.ToString()
+                Finally
+                    If failure IsNot Nothing AndAlso i < steps.Length Then
+                        ' Ends Main: its windows go without their closing questions.
+                        Console.WriteLine("    " & failure)
+                        i = steps.Length
+                        For Each f In Application.OpenForms.Cast(Of Form).Reverse().ToList()
+                            f.Dispose()
+                        Next
+                        Application.ExitThread()
+                    End If
+                    busy = False
+                End Try
+            End Sub
+        tmr.Start()
+        ' Main's start-up worker reports back through the thread's context, which a previous run's
+        ' message loop has taken down.
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Try
+            ModMain.Main()
+        Finally
+            tmr.Dispose()
+        End Try
+        Assert.True(failure Is Nothing, failure)
+        Assert.True(i = steps.Length, "Main ended before step " & i)
+    End Sub
+
+    ''' <summary>
+    ''' The topmost open window of that type, Nothing when none is shown.
+    ''' </summary>
+    Public Function Top(Of T As Form)() As T
+        Return Application.OpenForms.OfType(Of T).LastOrDefault(Function(f) f.Visible)
+    End Function
+
+    Public Function Find(Of T As Control)(parent As Control, name As String) As T
+        Return CType(parent.Controls.Find(name, True).First(), T)
+    End Function
+
+    ''' <summary>
+    ''' Clicks the named control once the window's loop runs again, so that a modal window it opens
+    ''' does not block the steps.
+    ''' </summary>
+    Public Function Click(form As Form, name As String) As Boolean
+        Return Click(form.Controls.Find(name, True).First())
+    End Function
+
+    Public Function Click(ctl As Control) As Boolean
+        Dim onClick = GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        ctl.BeginInvoke(Sub() onClick.Invoke(ctl, {EventArgs.Empty}))
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Answers the program's message box (SysMsgBox) with its first (OK/Yes) or second (No) button,
+    ''' once one is shown, and hands its prompt to the check.
+    ''' </summary>
+    Public Function Answer(yes As Boolean, Optional check As Action(Of String) = Nothing) As Func(Of Boolean)
+        Return Function()
+                   Dim box = Top(Of SysAppCtl.FrmMsgBox)()
+                   If box Is Nothing Then Return False
+                   If check IsNot Nothing Then check(Find(Of Label)(box, "LblPrompt").Text)
+                   Return Click(box, If(yes, "BtnOK", "BtnCancel"))
+               End Function
+    End Function
+
+    ''' <summary>
+    ''' Closes a plain message box (VB's MsgBox) once one is shown, handing its text to the check;
+    ''' with a button text (e.g. "Yes") it presses that button instead.
+    ''' </summary>
+    Public Function CloseMessage(Optional check As Action(Of String) = Nothing, Optional button As String = Nothing) As Func(Of Boolean)
+        Return Function()
+                   Dim box = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible)
+                   If box Is Nothing Then Return False
+                   If check IsNot Nothing Then
+                       check(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box)))
+                   End If
+                   If button Is Nothing Then
+                       box.BeginInvoke(Sub() box.Close())
+                   Else
+                       Dim btn = box.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = button)
+                       box.BeginInvoke(Sub() btn.PerformClick())
+                   End If
+                   Return True
+               End Function
+    End Function
+
+    ''' <summary>
+    ''' Types a user and password into the login window and confirms.
+    ''' </summary>
+    Public Function LogInAs(user As String, password As String) As Func(Of Boolean)
+        Return Function()
+                   Dim login = Top(Of FrmLogin)()
+                   If login Is Nothing Then Return False
+                   Find(Of SysAppCtl.CtlTextBox)(login, "CTxtUsername").Text = user
+                   Find(Of SysAppCtl.CtlTextBox)(login, "CTxtPassword").Text = password
+                   Return Click(login, "BtnConfirm")
+               End Function
+    End Function
+
+    ''' <summary>
+    ''' Runs the action once the main window is shown.
+    ''' </summary>
+    Public Function OnMain(action As Action(Of FrmMain)) As Func(Of Boolean)
+        Return Function()
+                   Dim main = Top(Of FrmMain)()
+                   If main Is Nothing Then Return False
+                   action(main)
+                   Return True
+               End Function
+    End Function
+
+    ''' <summary>
+    ''' Closes the main window and confirms the sign-out, which ends Main.
+    ''' </summary>
+    Public Function CloseMain() As Func(Of Boolean)()
+        Return {OnMain(Sub(m) m.BeginInvoke(Sub() m.Close())), Answer(True)}
+    End Function
+End Module
