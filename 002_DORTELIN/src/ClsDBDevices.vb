@@ -207,6 +207,8 @@ Public Class ClsDBDevices
             dr(DeviceDataColumnsEnum.username.ToString) = clsUtility.StrToBase64Str(device.UserName)
             dr(DeviceDataColumnsEnum.password.ToString) = clsUtility.StrToBase64Str(device.Password)
         Next
+        ' A device renamed in the tree is keyed by its new name from here on.
+        m_Devices = m_Devices.Values.ToDictionary(Function(d) d.DeviceName)
         Try
             For Each dr_delete In m_DevicesDTDelete.Rows
                 G_DBWorker.DeleteRow(dr_delete)

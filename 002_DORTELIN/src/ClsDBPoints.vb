@@ -156,6 +156,8 @@ Public Class ClsDBPoints
                 NewRow(PointDataColumnsEnum.parent_point_id.ToString) = P.ParentPointID
 
             Next
+            ' A point renamed in the tree is keyed by its new name from here on.
+            m_Points = m_Points.Values.ToDictionary(Function(p) p.PointName)
 
             '删除数据库中的数据
             For Each R As DataRow In m_PointsDTDelete.Rows

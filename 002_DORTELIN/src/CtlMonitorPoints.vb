@@ -696,6 +696,7 @@ Public Class CtlMonitorPoints
                             TsmiStreamType.Visible = True
                             TsmiDelay.Visible = True
                             TsmiDisconnect.Visible = True
+                            TsmiDevInfo.Visible = True
                             ' Checks the item that matches the playback running on this device, if
                             ' any.
                             ApplyStreamDelay(m_SelectedMonitorStreamType, m_SelectedMonitorDelayTime)
@@ -720,6 +721,7 @@ Public Class CtlMonitorPoints
                         TsmiStreamType.Visible = True
                         TsmiDelay.Visible = True
                         TsmiDisconnect.Visible = True
+                        TsmiDevInfo.Visible = True
                         ApplyStreamDelay(m_SelectedMonitorStreamType, m_SelectedMonitorDelayTime)
                         If device.LoginID >= 0 Then
                             If G_ConnectingDevices.ContainsKey(device.DeviceID) Then
@@ -871,7 +873,7 @@ Public Class CtlMonitorPoints
 
                 Dim deviceplans As Collection(Of ClsPlans.PlanInfo) = G_Plans.Plans(device.DeviceID)
                 For Each plan As ClsPlans.PlanInfo In deviceplans
-                    G_Plans.RemovePlan(plan.DeviceID)
+                    G_Plans.RemovePlan(plan.PlanID)
                 Next
                 G_Plans.SavePlans()
 

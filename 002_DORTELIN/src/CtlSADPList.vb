@@ -176,8 +176,6 @@ Public Class CtlSADPList
                 row.Cells(SADPInfoColumnEnum.ipv4_dhcp_status.ToString).Value = IIf(Chr(tmpDeviceInfo.struSadpDeviceInfo.bySupport) = "1", enabled, disabled)   'IPv4 DHCP 状态
                 row.Cells(SADPInfoColumnEnum.is_support_ezviz.ToString).Value = IIf(Chr(tmpDeviceInfo.struSadpDeviceInfo.byEZVIZCode) = "1", supported, notSupported)   ' 支持萤石云
                 row.Cells(SADPInfoColumnEnum.ezviz_status.ToString).Value = IIf(Chr(tmpDeviceInfo.struSadpDeviceInfo.byEZVIZCode) = "1", supported, notSupported)   '萤石云状态
-
-                Me.CDgvSADPList.Rows.Add(row)
             Catch ex As Exception
                 ClsLog.WriteLog(ex.Message)
             End Try

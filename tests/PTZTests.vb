@@ -1,0 +1,134 @@
+Imports System.IO
+Imports System.Reflection
+Imports DORTELIN
+Imports Xunit
+
+''' <summary>
+''' The PTZ page (CtlPTZ with its preset grid and custom presets) and the colour page (CtlImageColor)
+''' of the menu, from Sub Main, on the simulated device of stubs/DeviceSDK/devices.config shown live
+''' from the menu's tree. The device's position is read back through the program's ISAPI call.
+''' </summary>
+<Collection("DeviceSDK")>
+Public Class PTZTests
+    Private ReadOnly m_Cfg As XElement = XDocument.Load(Path.Combine(AppContext.BaseDirectory, "devices.config")).Root.Element("Device")
+    Private m As FrmMain
+
+    ''' <summary>
+    ''' Logs in, adds an area and the device through ClsDBPoints/ClsDBDevices, rebuilds the menu's tree
+    ''' as FrmMain does after a save and double-clicks the device's main stream.
+    ''' </summary>
+    Private Function ShowDeviceLive() As Func(Of Boolean)()
+        Return {LogInAs("dortelin", "<SUPERUSER_PASSWORD>"),
+            OnMain(Sub(main)
+                       m = main
+                       G_Points.Add("PTZ area", New ClsDBPoints.DBPointInfo With {.PointID = 901, .PointName = "PTZ area"})
+                       G_Points.SavePoints()
+                       G_Devices.Add(New ClsDBDevices.DBDeviceInfo With {.DeviceID = 901, .PointID = 901, .DeviceName = "PTZ cam", .LoginID = -1,
+                           .DeviceIP = m_Cfg.Element("Address").Value, .DevicePort = CInt(m_Cfg.Element("SdkPort").Value),
+                           .UserName = m_Cfg.Element("User").Value, .Password = m_Cfg.Element("Password").Value})
+                       G_Devices.SaveDevices()
+                       m.CtlMenus1.InitMonitorPoints()
+                       Dim tv = m.CtlMenus1.CtlMonitorPoints1.TvMonitorPoints
+                       tv.SelectedNode = tv.Nodes.Find("RealTime_TsmiStreamType0", True).First()
+                       tv.GetType().GetMethod("OnNodeMouseDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tv, {New TreeNodeMouseClickEventArgs(tv.SelectedNode, MouseButtons.Left, 2, 0, 0)})
+                   End Sub),
+            Function() m.CtlMonitors1.SelectedMonitor.PlayHandle >= 0}
+    End Function
+
+    ''' <summary>
+    ''' The device's pan, tilt and zoom as its ISAPI PTZ status gives them.
+    ''' </summary>
+    Private Function Position() As String
+        Dim out As String = "", status As String = ""
+        ClsSTDXMLConfig.LoginID = m.CtlMonitors1.SelectedMonitor.Device.LoginID
+        Assert.True(ClsSTDXMLConfig.STDXMLConfig("GET /ISAPI/PTZCtrl/channels/1/status", "", out, status))
+        Return XDocument.Parse(out).Root.Elements().First().ToString()
+    End Function
+
+    ''' <summary>
+    ''' Presses a button of the PTZ page with the mouse for a moment.
+    ''' </summary>
+    Private Shared Function Press(btn As Control) As Boolean
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
+        Dim raise = Sub(name As String) GetType(Control).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(btn, {e})
+        raise("OnMouseDown")
+        Threading.Thread.Sleep(400)
+        raise("OnMouseUp")
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Answers Yes to a VB MsgBox once it is shown.
+    ''' </summary>
+    Private Shared Function Yes() As Func(Of Boolean)
+        Return Function()
+                   Dim box = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible)
+                   If box Is Nothing Then Return False
+                   Dim btn = box.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Yes")
+                   box.BeginInvoke(Sub() btn.PerformClick())
+                   Return True
+               End Function
+    End Function
+
+    <Fact>
+    Public Sub MovesAndPresetsReachTheDeviceAndTheStatusBar()
+        NewDataDir()
+        Dim ptz As CtlPTZ = Nothing
+        Dim stored As String = Nothing
+        RunMain(60, ShowDeviceLive().Concat({
+            Function()
+                ptz = m.CtlMenus1.CtlPTZ1
+                m.CtlMenus1.BtnPTZ.PerformClick()
+                Return ptz.CDgvPresets.Rows.Count = CInt(m_Cfg.Element("Presets").Value)
+            End Function,
+            Function()
+                Dim before = Position()
+                Press(ptz.PicPTZRight)
+                Assert.NotEqual(before, Position())
+                stored = Position()
+                ptz.CDgvPresets.GetType().GetMethod("OnCellMouseEnter", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ptz.CDgvPresets, {New DataGridViewCellEventArgs(1, 2)})
+                Return Click(m, "PicSetPresetSet")
+            End Function,
+            Yes(),
+            Function() m.TsslblMsg.Text = "Preset 3 set successfully.",
+            Function()
+                Press(ptz.PicPTZTop)
+                Press(ptz.PicPTZZoonIn)
+                Assert.NotEqual(stored, Position())
+                Return Click(m, "PicGotoPresetSet")
+            End Function,
+            Function() m.TsslblMsg.Text = "Preset 3 called successfully." AndAlso Position() = stored,
+            Function()
+                ' A custom preset (set up in the client settings) calls its preset value.
+                Press(ptz.PicPTZLeft)
+                G_Presets.Add(New ClsDBPresets.DBPresetInfo With {.PresetName = "custom0", .PresetValue = 3, .PresetTooltip = "Gate", .PresetImage = -1})
+                G_Presets.SavePresets()
+                m.CtlMenus1.InitCustomPresets()
+                m.TsslblMsg.Text = ""
+                Return Click(m, "custom0")
+            End Function,
+            Function() m.TsslblMsg.Text = "Preset 3 called successfully." AndAlso Position() = stored
+        }).Concat(CloseMain()).Concat({Answer(True)}).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ColourOfTheSelectedLiveViewIsReadAndChanged()
+        NewDataDir()
+        Dim colour As CtlImageColor = Nothing
+        RunMain(60, ShowDeviceLive().Concat({
+            Function()
+                colour = m.CtlMenus1.CtlImageColor1
+                m.CtlMenus1.BtnPicColor.PerformClick()
+                Return colour.TbBrightness.Value = 6 AndAlso colour.TbTone.Value = 6
+            End Function,
+            Function()
+                colour.TbContrast.Value = 9
+                GetType(TrackBar).GetMethod("OnScroll", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(colour.TbContrast, {EventArgs.Empty})
+                Dim b, c, s, h As Integer
+                Assert.True(ClsHCNetSDK.NET_DVR_ClientGetVideoEffect(m.CtlMonitors1.SelectedMonitor.PlayHandle, b, c, s, h))
+                Assert.Equal({6, 9, 6, 6}, {b, c, s, h})
+                Return True
+            End Function
+        }).Concat(CloseMain()).Concat({Answer(True)}).ToArray())
+    End Sub
+End Class
