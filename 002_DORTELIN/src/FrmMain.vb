@@ -163,21 +163,29 @@ Public Class FrmMain
         If TabMain.TabPages.Contains(tp) = False Then
             TabMain.TabPages.Insert(0, tp)
         End If
-        For Each tp1 As TabPage In TabMain.TabPages
+        ' A copy of the list is walked, as Mono's collection skips pages removed during the walk; Mono
+        ' shows the page put back only when it is selected anew.
+        For Each tp1 As TabPage In TabMain.TabPages.Cast(Of TabPage).ToList()
             If tp1 IsNot tp Then
                 TabMain.TabPages.Remove(tp1)
             End If
         Next
+        TabMain.SelectedTab = Nothing
+        TabMain.SelectedTab = tp
     End Sub
     Private Sub SetTabUserManagerDisplay(ByVal tp As TabPage)
         If TabUserManager.TabPages.Contains(tp) = False Then
             TabUserManager.TabPages.Insert(0, tp)
         End If
-        For Each tp1 As TabPage In TabUserManager.TabPages
+        ' A copy of the list is walked, as Mono's collection skips pages removed during the walk; Mono
+        ' shows the page put back only when it is selected anew.
+        For Each tp1 As TabPage In TabUserManager.TabPages.Cast(Of TabPage).ToList()
             If tp1 IsNot tp Then
                 TabUserManager.TabPages.Remove(tp1)
             End If
         Next
+        TabUserManager.SelectedTab = Nothing
+        TabUserManager.SelectedTab = tp
     End Sub
 
     Public Function InitXMSDK() As Integer
