@@ -34,6 +34,15 @@ Public Class DeviceTreeTests
         ctl.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctl, {e})
     End Sub
 
+    ''' <summary>
+    ''' Opens the points page (the editor with the search above it) from the System menu.
+    ''' </summary>
+    Private Shared Sub ShowPointsPage(m As FrmMain)
+        m.CtlMenus1.BtnSystem.PerformClick()
+        Raise(m.CtlMenus1.CtlSystemMenus1.CtlPicButton1, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+        Assert.Same(m.TpMonitorPoints, m.TabMain.SelectedTab)
+    End Sub
+
     Private Shared Function Node(tv As TreeView, key As String) As TreeNode
         Return tv.Nodes.Find(key, True).FirstOrDefault()
     End Function
@@ -80,7 +89,7 @@ Public Class DeviceTreeTests
                        m = main
                        editor = m.CtlMonitorPoints1
                        menuTree = m.CtlMenus1.CtlMonitorPoints1
-                       m.TabMain.SelectedTab = m.TpMonitorPoints
+                       ShowPointsPage(m)
                        editor.TvMonitorPoints.SelectedNode = editor.TvMonitorPoints.Nodes(0)
                        editor.BtnAddPoint.PerformClick()
                        TypeLabel(editor.TvMonitorPoints.SelectedNode.Nodes(0), "Gate")
@@ -147,9 +156,14 @@ Public Class DeviceTreeTests
             End Function,
             FillLogin("Door cam"),
             Function() Saved("dt_devices", "device_name").SequenceEqual({"Door cam"}),
-            Function() Later(m, Sub() editor.BtnDelete.PerformClick()),
+            Function()
+                ' The device's storage plan goes with it.
+                G_Plans.AddPlan(dev.DeviceID + 5, New ClsPlans.PlanInfo With {.PlanID = dev.DeviceID + 5, .PlanName = "Nightly", .DeviceID = dev.DeviceID})
+                G_Plans.SavePlans()
+                Return Later(m, Sub() editor.BtnDelete.PerformClick())
+            End Function,
             Answer(True),
-            Function() Saved("dt_devices", "device_name").Length = 0,
+            Function() Saved("dt_devices", "device_name").Length = 0 AndAlso G_Plans.Plans(dev.DeviceID).Count = 0,
             Function()
                 Dim pt = Node(editor.TvMonitorPoints, "Point")
                 editor.TvMonitorPoints.SelectedNode = pt
@@ -175,7 +189,7 @@ Public Class DeviceTreeTests
                            m = main
                            sadp = m.CtlSADPList1
                            grid = sadp.CDgvSADPList
-                           m.TabMain.SelectedTab = m.TpMonitorPoints
+                           ShowPointsPage(m)
                            m.CtlMonitorPoints1.TvMonitorPoints.SelectedNode = m.CtlMonitorPoints1.TvMonitorPoints.Nodes(0)
                            m.CtlMonitorPoints1.BtnAddPoint.PerformClick()
                            sadp.BtnRefresh.PerformClick()
@@ -194,7 +208,7 @@ Public Class DeviceTreeTests
                 FillLogin("Found cam"),
                 Function() G_Devices.ContainsDeviceName("Found cam"),
                 Function()
-                    Assert.Equal({m_Cfg.Element("Address").Value}, Saved("dt_devices", "device_ip"))
+                    Assert.Equal(m_Cfg.Element("Address").Value, G_Devices.Devices("Found cam").DeviceIP)
                     Assert.NotNull(Node(m.CtlMenus1.CtlMonitorPoints1.TvMonitorPoints, "Device_Found cam"))
                     ' A new address set with the admin password shows at the next search.
                     grid.Rows(0).Selected = True
@@ -204,7 +218,9 @@ Public Class DeviceTreeTests
                     Dim frm = Top(Of FrmSADPDeviceInfo)()
                     If frm Is Nothing Then Return False
                     Find(Of CtlTextBox)(frm, "CTxtIP").Text = "127.0.0.2"
-                    Find(Of CtlTextBox)(frm, "CTxtAdminPWD").Text = m_Cfg.Element("Password").Value
+                    Dim pwd = Find(Of CtlTextBox)(frm, "CTxtAdminPWD")
+                    Assert.True(pwd.Bottom <= pwd.Parent.ClientSize.Height, "the admin password box is cut off")
+                    pwd.Text = m_Cfg.Element("Password").Value
                     Return Click(frm, "btnModify")
                 End Function,
                 Function() Top(Of FrmSADPDeviceInfo)() Is Nothing AndAlso grid.Rows.Count = 1 AndAlso ipOf() = "127.0.0.2"}, CloseMain()))

@@ -1334,7 +1334,7 @@ Public Class CtlMonitorPoints
             ' Only area and device nodes get the menu here.
             If TvMonitorPoints.SelectedNode.Name.StartsWith(TreeNodeTypeEnum.Point.ToString()) OrElse TvMonitorPoints.SelectedNode.Name.StartsWith(TreeNodeTypeEnum.Device.ToString()) Then
                 TvMonitorPoints.SelectedNode.ContextMenuStrip = CmsMonitorPoints
-                CmsMonitorPoints.Show()
+                CmsMonitorPoints.Show(TvMonitorPoints, e.Location)
             End If
         Else
             ' Any click other than a menu right-click tries to show the buffer box next to the

@@ -276,7 +276,8 @@ Public Class CtlSADPList
     Private Sub TsmiAddDeviceToClient_Click(sender As Object, e As EventArgs) Handles TsmiAddDeviceToClient.Click
         If Me.CDgvSADPList.SelectedRows.Count > 0 Then
             Dim selectedRow = Me.CDgvSADPList.SelectedRows.Item(0)
-            Dim ip As String = selectedRow.Cells(SADPInfoColumnEnum.ip.ToString).Value
+            ' The cell keeps the NUL padding of the SADP buffer, which is no part of the address.
+            Dim ip As String = Replace(selectedRow.Cells(SADPInfoColumnEnum.ip.ToString).Value, vbNullChar, "")
             ' The cell holds a string that is converted implicitly. A value that is not numeric
             ' throws here.
             Dim port As Integer = selectedRow.Cells(SADPInfoColumnEnum.port.ToString).Value

@@ -27,6 +27,7 @@ Partial Class FrmSADPDeviceInfo
         '
         'CtlSADPDeviceInfo1
         '
+        Me.CtlSADPDeviceInfo1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.CtlSADPDeviceInfo1.Location = New System.Drawing.Point(0, 0)
         Me.CtlSADPDeviceInfo1.Name = "CtlSADPDeviceInfo1"
         Me.CtlSADPDeviceInfo1.Size = New System.Drawing.Size(630, 220)

@@ -137,6 +137,7 @@ Public Class ctlSADPDeviceInfo
         CTxtSubnetMask.CaptionL = G_LangWK.getUnit("controls").getUnit("ctlSADPDeviceInfo").getUnit("grpNetworkInfo").getUnit("grpIPv4").getUnit("ctxtSubnetMask").getText
         CTxtGateway.CaptionL = G_LangWK.getUnit("controls").getUnit("ctlSADPDeviceInfo").getUnit("grpNetworkInfo").getUnit("grpIPv4").getUnit("ctxtGateway").getText
 
+        grpIPv6.Text = G_LangWK.getUnit("controls").getUnit("ctlSADPDeviceInfo").getUnit("grpNetworkInfo").getUnit("grpIPv6").getText
         CTxtIPv6.CaptionL = G_LangWK.getUnit("controls").getUnit("ctlSADPDeviceInfo").getUnit("grpNetworkInfo").getUnit("grpIPv6").getUnit("ctxtIPv6").getText
         CTxtIPv6SubnetPrefixLength.CaptionL = G_LangWK.getUnit("controls").getUnit("ctlSADPDeviceInfo").getUnit("grpNetworkInfo").getUnit("grpIPv6").getUnit("ctxtIPv6SubnetPrefixLength").getText
         CTxtGatewayIPv6.CaptionL = G_LangWK.getUnit("controls").getUnit("ctlSADPDeviceInfo").getUnit("grpNetworkInfo").getUnit("grpIPv6").getUnit("ctxtGatewayIPv6").getText
