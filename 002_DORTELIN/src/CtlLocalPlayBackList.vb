@@ -61,7 +61,7 @@ Public Class CtlLocalPlayBackList
                 ' from e.Node.Name.
                 Dim subFmt As String = String.Format("{0}\{1}_{2}_{3}", dirN, m_DevInfo.DeviceIP, m_DevInfo.DevicePort, "1")
                 If IO.Directory.Exists(subFmt) Then
-                    Dim dataStr As String() = Split(dirN, "\")
+                    Dim dataStr As String() = Split(dirN, IO.Path.DirectorySeparatorChar)
                     ' Day folder names must be numeric yyyyMMdd, or CLng throws. They are compared
                     ' as numbers, so 20240315 falls within 20240301 to 20240331.
                     If CLng(dataStr(dataStr.Length - 1)) <= CLng(CDtEndDate.yyyyMMdd) AndAlso CLng(dataStr(dataStr.Length - 1)) >= CLng(CDtStartDate.yyyyMMdd) Then
@@ -84,7 +84,7 @@ Public Class CtlLocalPlayBackList
         For Each videoN As String In IO.Directory.GetFiles(devicePath)
             Dim idxRow As Integer = CDgvLocalPlayBackList.Rows.Add
             Dim videoRow As DataGridViewRow = CDgvLocalPlayBackList.Rows(idxRow)
-            Dim fileN As String() = Split(videoN, "\")
+            Dim fileN As String() = Split(videoN, IO.Path.DirectorySeparatorChar)
             Dim filePart As String = fileN(fileN.Length - 1)
             Dim allTimeS As String() = Split(filePart, "_")
             ' Names must be exactly 40 characters and split into start_end_duration.mp4.

@@ -333,6 +333,8 @@ Public Class CtlStoragePlan
                     ' and 111 shows checked.
                     plandatecells(PlanDateColumnEnum.PlanDateStatus.ToString).Value = (plandateinfo.PlanDateStatus Mod 10) <> 0
                     row.Tag = plandateinfo
+                    ' The date list is collapsed, so the only date is selected here for the slot grids.
+                    row.Selected = True
 
                     LoadPlanActions()
 
