@@ -87,6 +87,8 @@ Public Module ProgramHelper
             ModMain.Main()
         Finally
             tmr.Dispose()
+            ' The wait window and its clock outlive Main in this process; the next run makes its own.
+            If G_FormWait IsNot Nothing Then G_FormWait.Dispose()
         End Try
         Assert.True(failure Is Nothing, failure)
         Assert.True(i = steps.Length, "Main ended before step " & i)
