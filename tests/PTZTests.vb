@@ -28,11 +28,19 @@ Public Class PTZTests
                            .UserName = m_Cfg.Element("User").Value, .Password = m_Cfg.Element("Password").Value})
                        G_Devices.SaveDevices()
                        m.CtlMenus1.InitMonitorPoints()
-                       Dim tv = m.CtlMenus1.CtlMonitorPoints1.TvMonitorPoints
-                       tv.SelectedNode = tv.Nodes.Find("RealTime_TsmiStreamType0", True).First()
-                       tv.GetType().GetMethod("OnNodeMouseDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tv, {New TreeNodeMouseClickEventArgs(tv.SelectedNode, MouseButtons.Left, 2, 0, 0)})
                    End Sub),
+            AddressOf DoubleClickMainStream,
             Function() m.CtlMonitors1.SelectedMonitor.PlayHandle >= 0}
+    End Function
+
+    ''' <summary>
+    ''' Double-clicks the device's main stream in the menu's tree: shown live in the selected tile.
+    ''' </summary>
+    Private Function DoubleClickMainStream() As Boolean
+        Dim tv = m.CtlMenus1.CtlMonitorPoints1.TvMonitorPoints
+        tv.SelectedNode = tv.Nodes.Find("RealTime_TsmiStreamType0", True).First()
+        tv.GetType().GetMethod("OnNodeMouseDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tv, {New TreeNodeMouseClickEventArgs(tv.SelectedNode, MouseButtons.Left, 2, 0, 0)})
+        Return True
     End Function
 
     ''' <summary>
@@ -127,8 +135,11 @@ Public Class PTZTests
                 Dim b, c, s, h As Integer
                 Assert.True(ClsHCNetSDK.NET_DVR_ClientGetVideoEffect(m.CtlMonitors1.SelectedMonitor.PlayHandle, b, c, s, h))
                 Assert.Equal({6, 9, 6, 6}, {b, c, s, h})
-                Return True
-            End Function
+                ' The same device shown in the empty next tile: its own colour is read.
+                GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(m.CtlMonitors1.Monitors(1), {EventArgs.Empty})
+                Return DoubleClickMainStream()
+            End Function,
+            Function() m.CtlMonitors1.Monitors(1).PlayHandle >= 0 AndAlso colour.TbContrast.Value = 6
         }).Concat(CloseMain()).Concat({Answer(True)}).ToArray())
     End Sub
 End Class

@@ -2,7 +2,21 @@ Imports System.ComponentModel
 Public Class CtlImageColor
     Private WithEvents m_VideoEffectBW As BackgroundWorker
 
+    Private m_PlayHandle As Integer
+
+    ''' <summary>
+    ''' The host sets the device before the view's handle, so a new handle reads the view's colour.
+    ''' </summary>
     Public Property PlayHandle As Integer
+        Get
+            Return m_PlayHandle
+        End Get
+        Set(value As Integer)
+            If value = m_PlayHandle Then Exit Property
+            m_PlayHandle = value
+            GetVideoEffect()
+        End Set
+    End Property
 
     ''' <summary>
     ''' Runs off the UI thread, so it touches no controls.
