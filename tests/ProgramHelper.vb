@@ -89,6 +89,11 @@ Public Module ProgramHelper
             tmr.Dispose()
             ' The wait window and its clock outlive Main in this process; the next run makes its own.
             If G_FormWait IsNot Nothing Then G_FormWait.Dispose()
+            ' The main window checks its storage plans over and over until the process ends; this
+            ' process goes on, so its worker is let go before the next run.
+            If G_FormMain IsNot Nothing Then
+                GetType(FrmMain).GetProperty("m_StoPlanBW", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(G_FormMain, Nothing)
+            End If
         End Try
         Assert.True(failure Is Nothing, failure)
         Assert.True(i = steps.Length, "Main ended before step " & i)

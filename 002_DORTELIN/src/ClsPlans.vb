@@ -63,7 +63,7 @@ Public Class ClsPlans
         End Property
 
         ''' <summary>
-        ''' Groups by the numeric PlanDate: Day is 0, Week is 1 to 6, Other is 8 and above. CLng
+        ''' Groups by the numeric PlanDate: Day is 0, Week is 1 to 7, Other is 8 and above. CLng
         ''' throws if PlanDate is not numeric.
         ''' </summary>
         Public ReadOnly Property PlanDates(plantype As ClsPlans.PlanTypeEnum) As Collection(Of ClsPlanDates.PlanDateInfo)
@@ -80,7 +80,7 @@ Public Class ClsPlans
                                 plans.Add(plandate)
                             End If
                         Case ClsPlans.PlanTypeEnum.Week
-                            If CLng(plandate.PlanDate) > 0 AndAlso CLng(plandate.PlanDate) < 7 Then
+                            If CLng(plandate.PlanDate) > 0 AndAlso CLng(plandate.PlanDate) <= 7 Then
                                 plans.Add(plandate)
                             End If
                     End Select

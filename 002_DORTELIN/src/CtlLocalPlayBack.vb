@@ -14,6 +14,7 @@ Public Class CtlLocalPlayBack
     Private m_CurrentPlaySpeed As Single
     Private m_CurrentSeekTime As Double
     Private m_IsFullScreen As Boolean
+    Private m_IsSound As Boolean
 
     Public Sub Init()
         ' -1 means no port is held. OpenFile checks for a value of 0 or more before stopping.
@@ -314,7 +315,9 @@ Public Class CtlLocalPlayBack
     End Sub
 
     Private Sub PicSonic_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PicSonic.Click
-        If ClsPlayCtrl.PlayM4_StopSound() Then
+        ' Each click turns this file's sound on (another file's sound stops) or off again.
+        m_IsSound = Not m_IsSound
+        If m_IsSound AndAlso ClsPlayCtrl.PlayM4_StopSound() Then
             ClsPlayCtrl.PlayM4_PlaySound(m_PlayerPort)
             Me.PicSonic.Image = My.Resources.Resources.sonic
             Me.PicSonic.ToolTip = "静音 关"
