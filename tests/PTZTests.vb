@@ -43,14 +43,8 @@ Public Class PTZTests
         Return True
     End Function
 
-    ''' <summary>
-    ''' The device's pan, tilt and zoom as its ISAPI PTZ status gives them.
-    ''' </summary>
     Private Function Position() As String
-        Dim out As String = "", status As String = ""
-        ClsSTDXMLConfig.LoginID = m.CtlMonitors1.SelectedMonitor.Device.LoginID
-        Assert.True(ClsSTDXMLConfig.STDXMLConfig("GET /ISAPI/PTZCtrl/channels/1/status", "", out, status))
-        Return XDocument.Parse(out).Root.Elements().First().ToString()
+        Return DevicePosition(m.CtlMonitors1.SelectedMonitor.Device.LoginID)
     End Function
 
     ''' <summary>

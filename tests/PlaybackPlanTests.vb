@@ -111,10 +111,27 @@ Public Class PlaybackPlanTests
         Dim m As FrmMain = Nothing
         Dim plan As CtlStoragePlan = Nothing
         Dim start As Date
+        Dim stored As String = Nothing
+        Dim icon = Path.Combine(Application.StartupPath, "data", "icons", "preset_1.png")
         RunMain(60, Steps({LogInAs("dortelin", SUPER_PASSWORD)}, ShowLive(data), {
             OnMain(Sub(main)
                        m = main
                        plan = m.CtlStoragePlan1
+                       ' The device's preset 4, and a custom preset calling it with an icon as the
+                       ' client settings write it; then the device is moved away.
+                       Dim login = m.CtlMonitors1.SelectedMonitor.Device.LoginID
+                       Assert.True(ClsHCNetSDK.NET_DVR_PTZPreset_Other(login, 1, ClsHCNetSDK.SET_PRESET, 4))
+                       stored = DevicePosition(login)
+                       ClsHCNetSDK.NET_DVR_PTZControlWithSpeed_Other(login, 1, ClsHCNetSDK.PAN_RIGHT, 0, 7)
+                       Threading.Thread.Sleep(300)
+                       ClsHCNetSDK.NET_DVR_PTZControlWithSpeed_Other(login, 1, ClsHCNetSDK.PAN_RIGHT, 1, 7)
+                       Assert.NotEqual(stored, DevicePosition(login))
+                       Directory.CreateDirectory(Path.GetDirectoryName(icon))
+                       Using bmp As New Bitmap(8, 8)
+                           bmp.Save(icon, Imaging.ImageFormat.Png)
+                       End Using
+                       G_Presets.Add(New ClsDBPresets.DBPresetInfo With {.PresetName = "custom0", .PresetValue = 4, .PresetTooltip = "Gate", .PresetImage = 1})
+                       G_Presets.SavePresets()
                        ' System, Storage: the device picked in the page's tree gets a new plan, enabled
                        ' by its check box; a daily plan has one date.
                        m.CtlMenus1.BtnSystem.PerformClick()
@@ -128,9 +145,10 @@ Public Class PlaybackPlanTests
                        plan.BeginInvoke(Sub() plan.BtnActionAdd0.PerformClick())
                    End Sub),
             Function()
-                ' A capture action from a few seconds ahead.
+                ' A capture action from a few seconds ahead, going to the custom preset first.
                 Dim dlg = Top(Of FrmPlanActionInfo)()
                 If dlg Is Nothing Then Return False
+                dlg.CtlPlanActionInfo1.LvOrders.Items.Cast(Of ListViewItem).Single().Checked = True
                 start = Now.AddSeconds(6)
                 dlg.CtlPlanActionInfo1.CDtActStartTime.Value = start
                 dlg.CtlPlanActionInfo1.CDtActEndTime.Value = start.AddMinutes(5)
@@ -140,8 +158,8 @@ Public Class PlaybackPlanTests
             Function()
                 Assert.Equal({"Storage Plan|0|1|1"}, Saved("select plan_name, plan_type, plan_enabled, device_id from dt_plans"))
                 Assert.Equal({"00000000|111"}, Saved("select plan_date, plan_date_status from dt_plan_dates"))
-                Assert.Equal({"0|" & start.ToString("HHmmss") & "|" & start.AddMinutes(5).ToString("HHmmss") & "|0"},
-                             Saved("select act_type, act_start_time, act_end_time, act_interval from dt_plan_acts"))
+                Assert.Equal({"0|" & start.ToString("HHmmss") & "|" & start.AddMinutes(5).ToString("HHmmss") & "|0|4"},
+                             Saved("select act_type, act_start_time, act_end_time, act_interval, act_order from dt_plan_acts"))
                 Assert.Equal(1, plan.CDgvActions0.Rows.Count)
                 Assert.Empty(Directory.GetFiles(G_Config.PictureFolder))
                 Return True
@@ -150,8 +168,10 @@ Public Class PlaybackPlanTests
             Function()
                 Dim taken = Date.ParseExact(Path.GetFileNameWithoutExtension(Directory.GetFiles(G_Config.PictureFolder)(0)).Split("_"c).Last(), "yyyyMMddHHmmssfff", Nothing)
                 Assert.InRange(taken, start.AddSeconds(-1), start.AddSeconds(10))
+                Assert.Equal(stored, DevicePosition(m.CtlMonitors1.SelectedMonitor.Device.LoginID))
                 Return True
             End Function}, CloseMain(), {Answer(True)}))
+        File.Delete(icon)
     End Sub
 
     Private Shared Function Saved(sql As String) As String()

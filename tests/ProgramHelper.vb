@@ -172,6 +172,16 @@ Public Module ProgramHelper
     End Function
 
     ''' <summary>
+    ''' The pan, tilt and zoom of a logged-in device as its ISAPI PTZ status gives them.
+    ''' </summary>
+    Public Function DevicePosition(loginID As Integer) As String
+        Dim out As String = "", status As String = ""
+        ClsSTDXMLConfig.LoginID = loginID
+        Assert.True(ClsSTDXMLConfig.STDXMLConfig("GET /ISAPI/PTZCtrl/channels/1/status", "", out, status))
+        Return XDocument.Parse(out).Root.Elements().First().ToString()
+    End Function
+
+    ''' <summary>
     ''' Runs the action once the main window is shown.
     ''' </summary>
     Public Function OnMain(action As Action(Of FrmMain)) As Func(Of Boolean)

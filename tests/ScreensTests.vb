@@ -106,10 +106,15 @@ Public Class ScreensTests
         Find(Of Button)(page, "BtnPresetAdd").PerformClick()
         Find(Of CtlTextBox)(page, "CTxtPresetValue").Text = "7"
         Find(Of CtlTextBox)(page, "CTxtPresetTooltip").Text = "Gate"
+        ' The image chosen for it is written where the preset buttons load it from.
+        Dim key = page.CtlCustomPresets1.PresetImages.Keys.Last()
+        Find(Of CtlComboBox)(page, "CCboPresetImage").SelectedValue = CStr(key)
         Find(Of Button)(page, "BtnOK").PerformClick()
 
         Dim preset = New ClsDBPresets().Presets.Single(Function(p) p.PresetTooltip = "Gate")
         Assert.Equal(7, preset.PresetValue)
+        Assert.Equal(key, preset.PresetImage)
+        File.Delete(Path.Combine(Application.StartupPath, "data", "icons", "preset_" & key & ".png"))
         Assert.Equal(count + 1, New ClsDBPresets().Presets.Count)
         ' The PTZ page's presets are built from the same G_Presets.
         Dim ptz As New CtlCustomPresets()

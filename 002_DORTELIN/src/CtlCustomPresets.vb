@@ -174,7 +174,7 @@ Public Class CtlCustomPresets
                     Dim path = pathDir & "\" & value
                     If ExistsFile(path) Then
                         '   ファイルが存在
-                        pb.Image = Image.FromFile(path)
+                        pb.Image = Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(path)))
                     Else
                         '   ファイルが存在しない
                         pb.Image = Me.PicBaseImage.Image
@@ -299,7 +299,7 @@ Public Class CtlCustomPresets
             Dim path As String = System.Windows.Forms.Application.StartupPath & "\data\icons" & "\preset_" & Preset.PresetImage & ".png"
             If ExistsFile(path) Then
                 '   ファイルが存在
-                Me.m_Presets(i).Image = Image.FromFile(path)
+                Me.m_Presets(i).Image = Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(path)))
             Else
                 '   ファイルが存在しない
                 Me.m_Presets(i).Image = Me.PicBaseImage.Image

@@ -239,7 +239,7 @@ Public Class CtlPlanActionInfo
                                   "\preset_" & itm.PresetImage & ".png"
             If ExistsFile(fpath) Then
                 Dim itmText = G_LangWK.GetUnit("commons").GetUnit("preset").GetUnit(CType(itm.PresetValue, String)).GetText()
-                IlstOrders.Images.Add(itm.PresetName, Image.FromFile(fpath))
+                IlstOrders.Images.Add(itm.PresetName, Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(fpath))))
                 ' Count - 1 is the index of the image just added. Presets whose icon file is
                 ' missing are left out of the list.
                 LvOrders.Items.Add(itm.PresetName, itmText, IlstOrders.Images.Count - 1).Tag = itm
