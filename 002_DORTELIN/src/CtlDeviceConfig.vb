@@ -57,4 +57,40 @@ Public Class CtlDeviceConfig
             Me.CtlDeviceNetwork1.ApplyDeviceNetwork(m_LoginID)
         End If
     End Sub
+    ''' <summary>
+    ''' Reads a parameter structure of a logged-in device through the SDK (the caller sets its dwSize);
+    ''' the SDK's message is shown when it fails. Shared by the info and network tabs.
+    ''' </summary>
+    Friend Shared Function GetDVRConfig(Of T As Structure)(loginID As Integer, command As UInteger, ByRef cfg As T) As Boolean
+        Dim dwReturn As UInteger = 0
+        Dim dwSize As Integer = Runtime.InteropServices.Marshal.SizeOf(cfg)
+        Dim ptrCfg As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(dwSize)
+        Runtime.InteropServices.Marshal.StructureToPtr(cfg, ptrCfg, False)
+        Dim res As Boolean = ClsHCNetSDK.NET_DVR_GetDVRConfig(loginID, command, -1, ptrCfg, CUInt(dwSize), dwReturn)
+        If res Then
+            cfg = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptrCfg, GetType(T)), T)
+        Else
+            ShowLastError()
+        End If
+        Runtime.InteropServices.Marshal.FreeHGlobal(ptrCfg)
+        Return res
+    End Function
+
+    ''' <summary>
+    ''' Writes a parameter structure back to a logged-in device; the SDK's message is shown when it fails.
+    ''' </summary>
+    Friend Shared Function SetDVRConfig(Of T As Structure)(loginID As Integer, command As UInteger, cfg As T) As Boolean
+        Dim dwSize As Integer = Runtime.InteropServices.Marshal.SizeOf(cfg)
+        Dim ptrCfg As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(dwSize)
+        Runtime.InteropServices.Marshal.StructureToPtr(cfg, ptrCfg, False)
+        Dim res As Boolean = ClsHCNetSDK.NET_DVR_SetDVRConfig(loginID, command, -1, ptrCfg, CUInt(dwSize))
+        If Not res Then ShowLastError()
+        Runtime.InteropServices.Marshal.FreeHGlobal(ptrCfg)
+        Return res
+    End Function
+
+    Private Shared Sub ShowLastError()
+        Dim iErr As Integer = CInt(ClsHCNetSDK.NET_DVR_GetLastError())
+        MessageBox.Show(Runtime.InteropServices.Marshal.PtrToStringAnsi(ClsHCNetSDK.NET_DVR_GetErrorMsg(iErr)))
+    End Sub
 End Class

@@ -75,38 +75,15 @@ Public Class CtlDeviceInfo
             devCfg.sDVRName = CTxtDeviceName.Text.Trim
             devCfg.dwDVRID = CUInt(Val(CTxtDeviceNo.Text))
             devCfg.dwRecycleRecord = IIf(ChkRecycleRecord.Checked, 1, 0)
-            Dim dwSize As Integer = Marshal.SizeOf(devCfg)
-            Dim ptrCfg As IntPtr = Marshal.AllocHGlobal(dwSize)
-            Marshal.StructureToPtr(devCfg, ptrCfg, False)
-            If Not ClsHCNetSDK.NET_DVR_SetDVRConfig(loginID, ClsHCNetSDK.NET_DVR_SET_DEVICECFG_V40, -1, ptrCfg, CUInt(dwSize)) Then
-                ShowLastError()
-            Else
+            If CtlDeviceConfig.SetDVRConfig(loginID, ClsHCNetSDK.NET_DVR_SET_DEVICECFG_V40, devCfg) Then
                 LoadDeviceConfig(loginID)
             End If
-            Marshal.FreeHGlobal(ptrCfg)
         End If
     End Sub
 
     Private Function GetDeviceConfig(loginID As Integer, ByRef devCfg As ClsHCNetSDK.NET_DVR_DEVICECFG_V40) As Boolean
-        Dim dwReturn As UInteger = 0
-        Dim dwSize As Integer = Marshal.SizeOf(devCfg)
-        Dim ptrCfg As IntPtr = Marshal.AllocHGlobal(dwSize)
-        Dim res As Boolean
-        devCfg.dwSize = CUInt(dwSize)
-        Marshal.StructureToPtr(devCfg, ptrCfg, False)
-        res = ClsHCNetSDK.NET_DVR_GetDVRConfig(loginID, ClsHCNetSDK.NET_DVR_GET_DEVICECFG_V40, -1, ptrCfg, CUInt(dwSize), dwReturn)
-        If res Then
-            devCfg = CType(Marshal.PtrToStructure(ptrCfg, GetType(ClsHCNetSDK.NET_DVR_DEVICECFG_V40)), ClsHCNetSDK.NET_DVR_DEVICECFG_V40)
-        Else
-            ShowLastError()
-        End If
-        Marshal.FreeHGlobal(ptrCfg)
-        Return res
+        devCfg.dwSize = CUInt(Marshal.SizeOf(devCfg))
+        Return CtlDeviceConfig.GetDVRConfig(loginID, ClsHCNetSDK.NET_DVR_GET_DEVICECFG_V40, devCfg)
     End Function
-
-    Private Sub ShowLastError()
-        Dim iErr As Integer = CInt(ClsHCNetSDK.NET_DVR_GetLastError())
-        MessageBox.Show(Marshal.PtrToStringAnsi(ClsHCNetSDK.NET_DVR_GetErrorMsg(iErr)))
-    End Sub
 
 End Class

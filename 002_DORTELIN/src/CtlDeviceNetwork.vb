@@ -91,33 +91,15 @@ Public Class CtlDeviceNetwork
             netCfg.struDnsServer2IpAddr.sIpV4 = CTxtDNS2.Text.Trim
             netCfg.wHttpPortNo = CUShort(Val(CTxtHttpPort.Text))
             netCfg.byUseDhcp = IIf(ChkDHCP.Checked, 1, 0)
-            Dim dwSize As Integer = Marshal.SizeOf(netCfg)
-            Dim ptrCfg As IntPtr = Marshal.AllocHGlobal(dwSize)
-            Marshal.StructureToPtr(netCfg, ptrCfg, False)
-            If Not ClsHCNetSDK.NET_DVR_SetDVRConfig(loginID, ClsHCNetSDK.NET_DVR_SET_NETCFG_V30, -1, ptrCfg, CUInt(dwSize)) Then
-                ShowLastError()
-            Else
+            If CtlDeviceConfig.SetDVRConfig(loginID, ClsHCNetSDK.NET_DVR_SET_NETCFG_V30, netCfg) Then
                 LoadDeviceNetwork(loginID)
             End If
-            Marshal.FreeHGlobal(ptrCfg)
         End If
     End Sub
 
     Private Function GetNetConfig(loginID As Integer, ByRef netCfg As ClsHCNetSDK.NET_DVR_NETCFG_V30) As Boolean
-        Dim dwReturn As UInteger = 0
-        Dim dwSize As Integer = Marshal.SizeOf(netCfg)
-        Dim ptrCfg As IntPtr = Marshal.AllocHGlobal(dwSize)
-        Dim res As Boolean
-        netCfg.dwSize = CUInt(dwSize)
-        Marshal.StructureToPtr(netCfg, ptrCfg, False)
-        res = ClsHCNetSDK.NET_DVR_GetDVRConfig(loginID, ClsHCNetSDK.NET_DVR_GET_NETCFG_V30, -1, ptrCfg, CUInt(dwSize), dwReturn)
-        If res Then
-            netCfg = CType(Marshal.PtrToStructure(ptrCfg, GetType(ClsHCNetSDK.NET_DVR_NETCFG_V30)), ClsHCNetSDK.NET_DVR_NETCFG_V30)
-        Else
-            ShowLastError()
-        End If
-        Marshal.FreeHGlobal(ptrCfg)
-        Return res
+        netCfg.dwSize = CUInt(Marshal.SizeOf(netCfg))
+        Return CtlDeviceConfig.GetDVRConfig(loginID, ClsHCNetSDK.NET_DVR_GET_NETCFG_V30, netCfg)
     End Function
 
     ''' <summary>
@@ -128,10 +110,5 @@ Public Class CtlDeviceNetwork
         If prefixLength > 0 Then mask = UInteger.MaxValue << (32 - Math.Min(prefixLength, 32))
         Return ((mask >> 24) And &HFF) & "." & ((mask >> 16) And &HFF) & "." & ((mask >> 8) And &HFF) & "." & (mask And &HFF)
     End Function
-
-    Private Sub ShowLastError()
-        Dim iErr As Integer = CInt(ClsHCNetSDK.NET_DVR_GetLastError())
-        MessageBox.Show(Marshal.PtrToStringAnsi(ClsHCNetSDK.NET_DVR_GetErrorMsg(iErr)))
-    End Sub
 
 End Class
