@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports DORTELIN
 Imports SysAppCtl
 Imports Xunit
@@ -14,10 +13,6 @@ Public Class DeviceTreeTests
     Private Const SUPER_PASSWORD As String = "<SUPERUSER_PASSWORD>"
     Private ReadOnly m_Cfg As XElement = XDocument.Load(Path.Combine(AppContext.BaseDirectory, "devices.config")).Root.Element("Device")
 
-    Private Shared Function Steps(ParamArray parts()() As Func(Of Boolean)) As Func(Of Boolean)()
-        Return parts.SelectMany(Function(p) p).ToArray()
-    End Function
-
     ''' <summary>
     ''' Runs the action once the window's loop runs again, so that a modal window it opens does not
     ''' block the steps.
@@ -26,13 +21,6 @@ Public Class DeviceTreeTests
         ctl.BeginInvoke(action)
         Return True
     End Function
-
-    ''' <summary>
-    ''' A tree event a user's mouse or keyboard raises (OnNodeMouseDoubleClick, OnNodeMouseClick).
-    ''' </summary>
-    Private Shared Sub Raise(ctl As Control, method As String, e As EventArgs)
-        ctl.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctl, {e})
-    End Sub
 
     ''' <summary>
     ''' Opens the points page (the editor with the search above it) from the System menu.

@@ -219,10 +219,10 @@ Public Class MonitorTests
         Assert.Equal(2, m_Mons.MonitorPreviewingCount)
 
         Dim pic = Find(Of PictureBox)(m_Mons.Monitors(1), "PicMonitor")
-        CallProtected(pic, "OnClick")
+        Raise(pic, "OnClick", EventArgs.Empty)
         Assert.Equal(1, m_Mons.SelectedMonitorIndex)
         Assert.True(Find(Of Label)(m_Mons.Monitors(1), "LblTop").Visible)
-        CallProtected(pic, "OnDoubleClick")
+        Raise(pic, "OnDoubleClick", EventArgs.Empty)
         Assert.True(m_Mons.MaxinumMonitorMode)
         Assert.False(m_Mons.Monitors(3).Visible)
 
@@ -239,10 +239,6 @@ Public Class MonitorTests
         Assert.True(item(m_Mons.Monitors(0), "TsmiFullScreen").Checked)
         item(mon, "TsmiCloseAll").PerformClick()
         Assert.Equal(0, m_Mons.MonitorPreviewingCount)
-    End Sub
-
-    Private Shared Sub CallProtected(ctl As Control, method As String)
-        GetType(Control).GetMethod(method, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(ctl, {EventArgs.Empty})
     End Sub
 
     ''' <summary>

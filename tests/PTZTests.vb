@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports DORTELIN
 Imports Xunit
 
@@ -39,7 +38,7 @@ Public Class PTZTests
     Private Function DoubleClickMainStream() As Boolean
         Dim tv = m.CtlMenus1.CtlMonitorPoints1.TvMonitorPoints
         tv.SelectedNode = tv.Nodes.Find("RealTime_TsmiStreamType0", True).First()
-        tv.GetType().GetMethod("OnNodeMouseDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tv, {New TreeNodeMouseClickEventArgs(tv.SelectedNode, MouseButtons.Left, 2, 0, 0)})
+        Raise(tv, "OnNodeMouseDoubleClick", New TreeNodeMouseClickEventArgs(tv.SelectedNode, MouseButtons.Left, 2, 0, 0))
         Return True
     End Function
 
@@ -52,24 +51,10 @@ Public Class PTZTests
     ''' </summary>
     Private Shared Function Press(btn As Control) As Boolean
         Dim e As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
-        Dim raise = Sub(name As String) GetType(Control).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(btn, {e})
-        raise("OnMouseDown")
+        Raise(btn, "OnMouseDown", e)
         Threading.Thread.Sleep(400)
-        raise("OnMouseUp")
+        Raise(btn, "OnMouseUp", e)
         Return True
-    End Function
-
-    ''' <summary>
-    ''' Answers Yes to a VB MsgBox once it is shown.
-    ''' </summary>
-    Private Shared Function Yes() As Func(Of Boolean)
-        Return Function()
-                   Dim box = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible)
-                   If box Is Nothing Then Return False
-                   Dim btn = box.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Yes")
-                   box.BeginInvoke(Sub() btn.PerformClick())
-                   Return True
-               End Function
     End Function
 
     <Fact>
@@ -88,10 +73,10 @@ Public Class PTZTests
                 Press(ptz.PicPTZRight)
                 Assert.NotEqual(before, Position())
                 stored = Position()
-                ptz.CDgvPresets.GetType().GetMethod("OnCellMouseEnter", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ptz.CDgvPresets, {New DataGridViewCellEventArgs(1, 2)})
+                Raise(ptz.CDgvPresets, "OnCellMouseEnter", New DataGridViewCellEventArgs(1, 2))
                 Return Click(m, "PicSetPresetSet")
             End Function,
-            Yes(),
+            CloseMessage(button:="Yes"),
             Function() m.TsslblMsg.Text = "Preset 3 set successfully.",
             Function()
                 Press(ptz.PicPTZTop)
@@ -125,12 +110,12 @@ Public Class PTZTests
             End Function,
             Function()
                 colour.TbContrast.Value = 9
-                GetType(TrackBar).GetMethod("OnScroll", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(colour.TbContrast, {EventArgs.Empty})
+                Raise(colour.TbContrast, "OnScroll", EventArgs.Empty)
                 Dim b, c, s, h As Integer
                 Assert.True(ClsHCNetSDK.NET_DVR_ClientGetVideoEffect(m.CtlMonitors1.SelectedMonitor.PlayHandle, b, c, s, h))
                 Assert.Equal({6, 9, 6, 6}, {b, c, s, h})
                 ' The same device shown in the empty next tile: its own colour is read.
-                GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(m.CtlMonitors1.Monitors(1), {EventArgs.Empty})
+                Raise(m.CtlMonitors1.Monitors(1), "OnClick", EventArgs.Empty)
                 Return DoubleClickMainStream()
             End Function,
             Function() m.CtlMonitors1.Monitors(1).PlayHandle >= 0 AndAlso colour.TbContrast.Value = 6

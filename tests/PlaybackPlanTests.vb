@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports DORTELIN
 Imports Xunit
 
@@ -11,17 +10,6 @@ Imports Xunit
 <Collection("DeviceSDK")>
 Public Class PlaybackPlanTests
     Private Const SUPER_PASSWORD As String = "<SUPERUSER_PASSWORD>"
-
-    Private Shared Function Steps(ParamArray parts()() As Func(Of Boolean)) As Func(Of Boolean)()
-        Return parts.SelectMany(Function(p) p).ToArray()
-    End Function
-
-    ''' <summary>
-    ''' An event a user's mouse raises (OnNodeMouseClick, OnCellDoubleClick, ...).
-    ''' </summary>
-    Private Shared Sub Raise(ctl As Control, method As String, e As EventArgs)
-        ctl.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctl, {e})
-    End Sub
 
     ''' <summary>
     ''' Puts the stand-in camera into the tree (as the points editor saves it, FrmMain then rebuilds

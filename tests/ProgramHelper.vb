@@ -55,6 +55,11 @@ Public Module ProgramHelper
         Dim tmr As New Timer With {.Interval = 150}
         AddHandler tmr.Tick,
             Sub()
+                ' Under Mono the loop's quit can be taken by a nested loop (the closing questions,
+                ' the wait window's DoEvents), so Main's loop may outlive its last window: it is
+                ' ended again once no window has been shown for a few seconds after the last step.
+                If i >= steps.Length AndAlso Application.OpenForms.Cast(Of Form).Any(Function(f) f.Visible) Then started = Date.Now
+                If i >= steps.Length AndAlso (Date.Now - started).TotalSeconds > 3 Then Application.ExitThread()
                 If busy OrElse i >= steps.Length Then Return
                 busy = True
                 Try
@@ -97,6 +102,21 @@ Public Module ProgramHelper
         End Try
         Assert.True(failure Is Nothing, failure)
         Assert.True(i = steps.Length, "Main ended before step " & i)
+    End Sub
+
+    ''' <summary>
+    ''' Joins groups of steps into one list for RunMain.
+    ''' </summary>
+    Public Function Steps(ParamArray parts()() As Func(Of Boolean)) As Func(Of Boolean)()
+        Return parts.SelectMany(Function(p) p).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' Raises an event as a user's mouse or keyboard does, through the control's own protected
+    ''' On... method (OnNodeMouseClick, OnCellDoubleClick, OnScroll, ...).
+    ''' </summary>
+    Public Sub Raise(ctl As Control, method As String, e As EventArgs)
+        ctl.GetType().GetMethod(method, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(ctl, {e})
     End Sub
 
     ''' <summary>

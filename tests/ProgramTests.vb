@@ -10,10 +10,6 @@ Imports Xunit
 Public Class ProgramTests
     Private Const SUPER_PASSWORD As String = "<SUPERUSER_PASSWORD>"
 
-    Private Shared Function Steps(ParamArray parts()() As Func(Of Boolean)) As Func(Of Boolean)()
-        Return parts.SelectMany(Function(p) p).ToArray()
-    End Function
-
     <Fact>
     Public Sub FirstStartCreatesDatabaseAndTheLoginRemembersTheUser()
         Dim data = NewDataDir()
