@@ -146,6 +146,26 @@ Public Class MonitorTests
     End Sub
 
     ''' <summary>
+    ''' On a fresh install the client config's default folders, Data\Pictures and Data\Records beside
+    ''' the exe, ship with the program, so the first capture is written there.
+    ''' </summary>
+    <Fact>
+    Public Sub FirstCaptureGoesToTheFolderShippedBesideTheProgram()
+        Dim data = Path.Combine(RepoDir(), "002_DORTELIN", "src", "bin", "Debug", "Data")
+        G_Config.PictureFolder = Path.Combine(data, "Pictures")
+        G_Config.RecordFolder = Path.Combine(data, "Records")
+        ' A folder that does not exist would be replaced by the default.
+        Assert.Equal(Path.Combine(data, "Records"), G_Config.RecordFolder)
+        Dim captured As String = Nothing
+        AddHandler m_Mons.MonitorPictureCapturedEvent, Sub(p, m) captured = p
+        m_Mons.ConnectRealPlay(m_Dev, m_Dev.Channel, 0)
+
+        m_Mons.CapturePicture(m_Dev.DeviceID)
+        Assert.True(WaitFor(Function() captured IsNot Nothing, 5000))
+        File.Delete(captured)
+    End Sub
+
+    ''' <summary>
     ''' A recording started and stopped is filed as RecordFolder\yyyyMMdd\IP_Port_1\start_end_secs.mp4,
     ''' which the playback list reads and the player opens.
     ''' </summary>
@@ -237,6 +257,17 @@ Public Class MonitorTests
         item(mon, "TsmiFullScreen").PerformClick()
         Assert.True(fullScreen)
         Assert.True(item(m_Mons.Monitors(0), "TsmiFullScreen").Checked)
+        ' One view's sound at a time: tile 3 takes it and tile 1's check follows; closing tile 1
+        ' leaves tile 3's sound on, which then turns off without an error.
+        Dim other = m_Mons.Monitors(3)
+        Dim prompts As New List(Of String)
+        AddHandler other.MonitorPromptMsgEvent, Sub(msg) prompts.Add(msg)
+        item(other, "TsmiSound").PerformClick()
+        Assert.False(item(mon, "TsmiSound").Checked)
+        item(mon, "TsmiClose").PerformClick()
+        item(other, "TsmiSound").PerformClick()
+        Assert.False(item(other, "TsmiSound").Checked)
+        Assert.Empty(prompts)
         item(mon, "TsmiCloseAll").PerformClick()
         Assert.Equal(0, m_Mons.MonitorPreviewingCount)
     End Sub
@@ -314,6 +345,10 @@ Public Class MonitorTests
             Dim reloaded As Boolean = False
             AddHandler mon.MonitorOSDReLoaded, Sub(i, d) reloaded = True
 
+            mon.ContextMenuStrip.Items.Find("TsmiOSDInfo", False)(0).PerformClick()
+            ' A cancelled edit is not kept: opened again, the editor shows the camera's text.
+            mon.Controls.OfType(Of SysAppCtl.CtlCheckBox)().Single(Function(b) b.Text = osd.TextString.PlainText).Text = "Cancelled"
+            Find(Of Button)(mon, "BtnOSDInfoCancel").PerformClick()
             mon.ContextMenuStrip.Items.Find("TsmiOSDInfo", False)(0).PerformClick()
             Dim box = mon.Controls.OfType(Of SysAppCtl.CtlCheckBox)().Single(Function(b) b.Text = osd.TextString.PlainText)
             Assert.True(box.Visible)

@@ -60,6 +60,10 @@ Public Class PlaybackPlanTests
                        ' The playback page lists the device's day folders; a click on the day lists its
                        ' recordings and a double-click plays one.
                        m.CtlMenus1.BtnPlayBack.PerformClick()
+                       ' The player's buttons are hovered (their hover picture fills them) while it starts.
+                       For Each b In player.PlLocalPlayerButton.Controls.OfType(Of SysAppCtl.CtlPicButton)().Concat({player.PicOpenFile})
+                           Raise(b.Controls.Find("PictureBox2", False)(0), "OnMouseEnter", EventArgs.Empty)
+                       Next
                        Dim tree = m.CtlMenus1.CtlMonitorPoints1.TvMonitorPoints
                        tree.SelectedNode = tree.Nodes(0)
                        tree.SelectedNode = tree.Nodes.Find("Device_Cam", True)(0)
@@ -74,6 +78,8 @@ Public Class PlaybackPlanTests
                    End Sub),
             Function() player.TbLocalPlayBack.Value > 0,
             Function()
+                ' Hovered, each button kept its designed size, so the clicks hit the buttons they name.
+                Assert.All(player.PlLocalPlayerButton.Controls.OfType(Of SysAppCtl.CtlPicButton)().Concat({player.PicOpenFile}), Sub(b) Assert.Equal(New Size(48, 48), b.Size))
                 ' Fast doubles the speed; a frame step pauses it; the seek bar moves it.
                 Raise(player.PicFast, "OnClick", EventArgs.Empty)
                 Assert.Equal("X 2", player.LblCurrentPlaySpeed.Text)

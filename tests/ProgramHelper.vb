@@ -48,6 +48,11 @@ Public Module ProgramHelper
         If Not Environment.GetEnvironmentVariable("PATH").StartsWith(scDir) Then
             Environment.SetEnvironmentVariable("PATH", scDir & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
         End If
+        ' The npf driver is installed and running in this run's own service state (the sc stand-in
+        ' reads SC_STATE_FILE), so Main keeps it and starts no installer, on every machine alike.
+        Dim scState = Path.Combine(Path.GetDirectoryName(G_DataDirPath), "services.state")
+        File.WriteAllText(scState, "npf" & vbTab & "4" & vbLf)
+        Environment.SetEnvironmentVariable("SC_STATE_FILE", scState)
         Dim i = 0
         Dim busy = False
         Dim failure As String = Nothing

@@ -113,6 +113,31 @@ Public Class SysAppCtlTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' After earlier edits were committed (InputOK, as leaving the grid does), the focus passing from
+    ''' the grid to a list still leaves the list open, so the pick reaches CellInputCompleted.
+    ''' </summary>
+    <Fact>
+    Public Sub GridListPickAfterEarlierEditsReachesCellInputCompleted()
+        Using frm As New Form()
+            Dim grid = NewGrid(frm, DataGridViewTextBoxColumnEx.InputModeEnum.Combox, Nothing)
+            Dim types As New DataTable()
+            types.Columns.Add("text")
+            types.Columns.Add("value")
+            types.Rows.Add("Daily", "0")
+            types.Rows.Add("Weekly", "1")
+            DirectCast(grid.Columns(0), DataGridViewTextBoxColumnEx).DataTable = types
+            Dim picked As New List(Of Object)
+            AddHandler grid.CellInputCompleted, Sub(cell, cancelled, changed) picked.Add(cell.Tag)
+            grid.InputOK()
+            grid.InputOK()
+            grid.DisplayInput(0, 0)
+            Raise(grid, "OnLostFocus", EventArgs.Empty)
+            grid.Controls.OfType(Of CtlComboBox)().Single().SelectedValue = "1"
+            Assert.Equal(New Object() {"1"}, picked)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub BoxesWithTooltipAreCreatedOffAForm()
         Dim box As New CtlTextBox With {.Tooltip = "Device name"}

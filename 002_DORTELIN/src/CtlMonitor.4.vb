@@ -21,6 +21,9 @@ Partial Public Class CtlMonitor
     ' new texts.
     Private Const OSD_TEXT_MAX As Integer = 8
 
+    ' The tile whose sound is on: the SDK plays one live view's sound at a time.
+    Private Shared m_SoundMonitor As CtlMonitor
+
 #Region "Connect / stop"
     ''' <summary>
     ''' Starts the live view of the device's channel into PicMonitor. Returns the play handle, or -1
@@ -146,6 +149,7 @@ Partial Public Class CtlMonitor
         If m_bSound Then
             If m_IsDelayPreviewing Then ClsPlayCtrl.PlayM4_StopSound() Else ClsHCNetSDK.NET_DVR_CloseSound()
             m_bSound = False
+            m_SoundMonitor = Nothing
         End If
         ' Both panels report their end while the handle still counts as playing.
         If PlOSDInfoButton.Visible Then SetOSDControl(False)
@@ -800,6 +804,8 @@ Partial Public Class CtlMonitor
 
     Private Sub TsmiOSDInfo_Click(sender As Object, e As EventArgs) Handles TsmiOSDInfo.Click, LblOSDInfo.Click
         If m_PlayHandle < 0 OrElse m_CChkOSDDate Is Nothing OrElse Not TsmiOSDInfo.Enabled Then Return
+        ' The boxes show the camera's overlays each time, not what a cancelled edit left in them.
+        LoadOSDInfo()
         SetOSDControl(True)
         DrawOSDText()
     End Sub
@@ -1010,10 +1016,18 @@ Partial Public Class CtlMonitor
         Dim ok As Boolean
         If m_bSound Then
             ok = If(m_IsDelayPreviewing, ClsPlayCtrl.PlayM4_StopSound(), ClsHCNetSDK.NET_DVR_CloseSound())
-            If ok Then m_bSound = False
+            If ok Then
+                m_bSound = False
+                m_SoundMonitor = Nothing
+            End If
         Else
+            ' The tile that has the sound turns it off first, so its check follows.
+            If m_SoundMonitor IsNot Nothing AndAlso m_SoundMonitor.m_bSound Then m_SoundMonitor.TsmiSound_Click(sender, e)
             ok = If(m_IsDelayPreviewing, m_PlayerPort >= 0 AndAlso ClsPlayCtrl.PlayM4_PlaySound(m_PlayerPort), ClsHCNetSDK.NET_DVR_OpenSound(m_PlayHandle))
-            If ok Then m_bSound = True
+            If ok Then
+                m_bSound = True
+                m_SoundMonitor = Me
+            End If
         End If
         If Not ok Then RaiseEvent MonitorPromptMsgEvent(G_LangWK.GetUnit("controls").GetUnit("ctlmonitor").GetUnit("msgs").GetUnit("009").GetText() & ClsHCNetSDK.NET_DVR_GetLastErrorMsg())
         TsmiSound.Checked = m_bSound

@@ -490,6 +490,8 @@ Public Class CtlDataGridViewEx
             cell.Tag = InputTimeBox.Value
             RaiseEvent CellInputCompleted(cell, False, True)
         End If
+        ' Attached once at most (Handles attaches it too), so that DisplayInput's one RemoveHandler detaches it.
+        RemoveHandler LostFocus, AddressOf CtlDataGridViewEx_LostFocus
         AddHandler LostFocus, AddressOf CtlDataGridViewEx_LostFocus
     End Sub
     Private Sub InputCheckBox_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles InputCheckBox.LostFocus
@@ -776,6 +778,7 @@ Public Class CtlDataGridViewEx
         Me.Focus()
         AddHandler InputTextBox.LostFocus, AddressOf InputTextBox_LostFocus
         AddHandler InputDateTimeBox.LostFocus, AddressOf InputDateTimeBox_LostFocus
+        RemoveHandler LostFocus, AddressOf CtlDataGridViewEx_LostFocus
         AddHandler LostFocus, AddressOf CtlDataGridViewEx_LostFocus
 
     End Sub
@@ -806,6 +809,7 @@ Public Class CtlDataGridViewEx
         RaiseEvent CellInputCompleted(cell, True, False)
         Me.Focus()
         AddHandler InputTextBox.LostFocus, AddressOf InputTextBox_LostFocus
+        RemoveHandler LostFocus, AddressOf CtlDataGridViewEx_LostFocus
         AddHandler LostFocus, AddressOf CtlDataGridViewEx_LostFocus
     End Sub
     ''' <summary>

@@ -186,6 +186,11 @@ Public Class CtlPicButton
         PictureBox1.Parent = Me
         PictureBox2.Parent = Me
         PictureBox3.Parent = Me
+        ' The parts fill the button exactly; with their margins (which Mono counts) an AutoSize
+        ' button's preferred size outgrew it on every layout.
+        For Each part As Control In Controls
+            part.Margin = Padding.Empty
+        Next
     End Sub
 
     ''' <summary>
