@@ -490,7 +490,8 @@ Public Class CtlDataGridViewEx
             cell.Tag = InputTimeBox.Value
             RaiseEvent CellInputCompleted(cell, False, True)
         End If
-        ' Attached once at most (Handles attaches it too), so that DisplayInput's one RemoveHandler detaches it.
+        ' Attached once at most (Handles attaches it too), so that DisplayInput's one RemoveHandler
+        ' detaches it.
         RemoveHandler LostFocus, AddressOf CtlDataGridViewEx_LostFocus
         AddHandler LostFocus, AddressOf CtlDataGridViewEx_LostFocus
     End Sub
