@@ -30,8 +30,10 @@ Public Module ProgramHelper
         Dim src = Path.Combine(RepoDir(), "002_DORTELIN", "src", "bin", "Debug", "Data")
         Dim dir = Path.Combine(Path.GetTempPath(), "dortelin-tests", Guid.NewGuid().ToString("N"), "Data")
         For Each f In Directory.GetFiles(src, "*", SearchOption.AllDirectories)
-            If f.EndsWith("data.db") OrElse f.Contains(Path.DirectorySeparatorChar & "Logs" & Path.DirectorySeparatorChar) Then Continue For
-            Dim target = Path.Combine(dir, f.Substring(src.Length + 1))
+            Dim rel = f.Substring(src.Length + 1)
+            ' What a run of the program left there (its database, logs, pictures, recordings) is not copied.
+            If rel = "data.db" OrElse {"Logs", "Pictures", "Records"}.Contains(rel.Split(Path.DirectorySeparatorChar)(0)) Then Continue For
+            Dim target = Path.Combine(dir, rel)
             Directory.CreateDirectory(Path.GetDirectoryName(target))
             File.Copy(f, target)
         Next
