@@ -42,6 +42,7 @@ Public Class PlaybackPlanTests
         Dim m As FrmMain = Nothing
         Dim list As CtlLocalPlayBackList = Nothing
         Dim player As CtlLocalPlayBack = Nothing
+        Dim buttons As SysAppCtl.CtlPicButton() = Nothing
         Dim dayFolder = ""
         Dim started As Date
         RunMain(60, Steps({LogInAs("dortelin", SUPER_PASSWORD)}, ShowLive(data), {
@@ -61,7 +62,8 @@ Public Class PlaybackPlanTests
                        ' recordings and a double-click plays one.
                        m.CtlMenus1.BtnPlayBack.PerformClick()
                        ' The player's buttons are hovered (their hover picture fills them) while it starts.
-                       For Each b In player.PlLocalPlayerButton.Controls.OfType(Of SysAppCtl.CtlPicButton)().Concat({player.PicOpenFile})
+                       buttons = player.PlLocalPlayerButton.Controls.OfType(Of SysAppCtl.CtlPicButton)().Concat({player.PicOpenFile}).ToArray()
+                       For Each b In buttons
                            Raise(b.Controls.Find("PictureBox2", False)(0), "OnMouseEnter", EventArgs.Empty)
                        Next
                        Dim tree = m.CtlMenus1.CtlMonitorPoints1.TvMonitorPoints
@@ -79,7 +81,7 @@ Public Class PlaybackPlanTests
             Function() player.TbLocalPlayBack.Value > 0,
             Function()
                 ' Hovered, each button kept its designed size, so the clicks hit the buttons they name.
-                Assert.All(player.PlLocalPlayerButton.Controls.OfType(Of SysAppCtl.CtlPicButton)().Concat({player.PicOpenFile}), Sub(b) Assert.Equal(New Size(48, 48), b.Size))
+                Assert.All(buttons, Sub(b) Assert.Equal(New Size(48, 48), b.Size))
                 ' Fast doubles the speed; a frame step pauses it; the seek bar moves it.
                 Raise(player.PicFast, "OnClick", EventArgs.Empty)
                 Assert.Equal("X 2", player.LblCurrentPlaySpeed.Text)
