@@ -134,13 +134,17 @@ Public Class ClsHttp
         ' A redirect response is returned as it is rather than followed. Exceptions from here on
         ' reach the caller.
         request.AllowAutoRedirect = False
+        request.Headers = headers
         request.UserAgent = userAgent
         request.Host = host
         request.ContentType = contentType
-        request.Headers = headers
 
-        Dim stream As System.IO.Stream = DirectCast(request.GetResponse(), System.Net.HttpWebResponse).GetResponseStream()
-        result = New System.IO.StreamReader(stream, System.Text.Encoding.UTF8).ReadToEnd()
+        Using response As System.Net.HttpWebResponse = DirectCast(request.GetResponse(), System.Net.HttpWebResponse)
+            Dim stream As System.IO.Stream = response.GetResponseStream()
+            Using reader As New System.IO.StreamReader(stream, System.Text.Encoding.UTF8)
+                result = reader.ReadToEnd()
+            End Using
+        End Using
         Return result
     End Function
 
@@ -151,6 +155,9 @@ Public Class ClsHttp
         Dim request As System.Net.HttpWebRequest = DirectCast(System.Net.WebRequest.Create(url), System.Net.HttpWebRequest)
         request.Method = "POST"
         request.AllowAutoRedirect = False
+        If (headers IsNot Nothing) Then
+            request.Headers = headers
+        End If
         ' A null or empty argument leaves the request default in place.
         If (Not String.IsNullOrEmpty(userAgent)) Then
             request.UserAgent = userAgent
@@ -161,9 +168,6 @@ Public Class ClsHttp
         If (Not String.IsNullOrEmpty(contentType)) Then
             request.ContentType = contentType
         End If
-        If (headers IsNot Nothing) Then
-            request.Headers = headers
-        End If
 
         ' Length is in UTF-8 bytes, not characters: "é" is 1 character but 2 bytes. A Nothing
         ' value for data throws here.
@@ -173,8 +177,12 @@ Public Class ClsHttp
         requestStream.Write(dataBytes, 0, dataBytes.Length)
         requestStream.Close()
 
-        Dim responseStream As System.IO.Stream = DirectCast(request.GetResponse(), System.Net.HttpWebResponse).GetResponseStream()
-        result = New System.IO.StreamReader(responseStream, System.Text.Encoding.UTF8).ReadToEnd()
+        Using response As System.Net.HttpWebResponse = DirectCast(request.GetResponse(), System.Net.HttpWebResponse)
+            Dim responseStream As System.IO.Stream = response.GetResponseStream()
+            Using reader As New System.IO.StreamReader(responseStream, System.Text.Encoding.UTF8)
+                result = reader.ReadToEnd()
+            End Using
+        End Using
         Return result
     End Function
 #End Region
