@@ -295,7 +295,7 @@ Public Class ClsConfig
         Dim json As String = SysDBLib.ModDBLib.DataTableToJson(m_ConfigDT.TableName, m_ConfigDT)
         ret = SysUtility.modUtility.WriteToFile(backDir & "\" & m_ConfigDT.TableName & ".json", json)
 
-        Return True
+        Return ret
     End Function
 
     Public Function RestoreConfig(ByVal backFile As String) As Boolean
@@ -303,7 +303,10 @@ Public Class ClsConfig
             Dim json As String = SysUtility.modUtility.ReadFromFile(backFile)
             Dim dt As DataTable = SysDBLib.ModDBLib.JsonToDataTable(json)
             G_DBWorker.TruncateTable(m_ConfigDT.TableName)
-            G_DBWorker.InsertTable(dt)
+            If Not G_DBWorker.InsertTable(dt) Then
+                G_DBWorker.InsertTable(m_ConfigDT)
+                Return False
+            End If
             m_ConfigDT = dt
             Return True
         Catch ex As Exception
