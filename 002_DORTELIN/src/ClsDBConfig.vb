@@ -67,8 +67,7 @@ Public Class ClsDBConfig
     Public Function BackupConfig(ByVal backDir As String) As Boolean
         Dim sJson As String
         sJson = DataTableToJson(m_ConfigDT.TableName, m_ConfigDT)
-        WriteToFile(backDir & "\" & m_ConfigDT.TableName & ".json", sJson)
-        Return True
+        Return WriteToFile(backDir & "\" & m_ConfigDT.TableName & ".json", sJson)
     End Function
 
     Public Function RestoreConfig(ByVal backFile As String) As Boolean
@@ -76,7 +75,10 @@ Public Class ClsDBConfig
             Dim backDT As DataTable
             backDT = JsonToDataTable(ReadFromFile(backFile))
             G_DBWorker.TruncateTable(m_ConfigDT.TableName)
-            G_DBWorker.InsertTable(backDT)
+            If Not G_DBWorker.InsertTable(backDT) Then
+                G_DBWorker.InsertTable(m_ConfigDT)
+                Return False
+            End If
             m_ConfigDT = backDT
             Return True
         Catch ex As Exception
