@@ -224,8 +224,7 @@ Public Class ClsDBDevices
     Public Function BackupDevices(ByVal backDir As String) As Boolean
         Dim sJson As String
         sJson = DataTableToJson(m_DevicesDT.TableName, m_DevicesDT)
-        WriteToFile(backDir & "\" & m_DevicesDT.TableName & ".json", sJson)
-        Return True
+        Return WriteToFile(backDir & "\" & m_DevicesDT.TableName & ".json", sJson)
     End Function
 
     Public Function RestoreDevices(ByVal backFile As String) As Boolean
@@ -233,8 +232,11 @@ Public Class ClsDBDevices
             Dim backDT As DataTable
             backDT = JsonToDataTable(ReadFromFile(backFile))
             G_DBWorker.TruncateTable(m_DevicesDT.TableName)
-            G_DBWorker.InsertTable(backDT)
-            m_DevicesDT = backDT
+            If Not G_DBWorker.InsertTable(backDT) Then
+                G_DBWorker.InsertTable(m_DevicesDT)
+                Return False
+            End If
+            LoadDevices()
             Return True
         Catch ex As Exception
             Return False
