@@ -76,6 +76,7 @@ Public Class ClsDBOSDs
         Get
             Dim clList As New ObjectModel.Collection(Of MediaConf.ClsOSD.OSDStructure)
             For Each drRow As DataRow In m_OSDsDT.Rows
+                If drRow.RowState = DataRowState.Deleted Then Continue For
                 ' The numeric columns are expected to be non-null, because the values are
                 ' converted straight to Integer and Decimal.
                 Dim deviceID As Integer = drRow(OSDDataColumnsEnum.device_id.ToString)
@@ -116,6 +117,7 @@ Public Class ClsDBOSDs
                 clOSD.TextString.BackgroundColor.Y = osdTxtBcolorY
                 clOSD.TextString.BackgroundColor.Z = osdTxtBcolorZ
                 clOSD.TextString.PlainText = osdTxtPlain
+                clOSD.TextString.Extension.ChannelName = IIf(osdTxtExChannel <> 0, True, False)
 
                 clList.Add(clOSD)
             Next
@@ -166,6 +168,7 @@ Public Class ClsDBOSDs
                 clOSD.TextString.BackgroundColor.Y = osdTxtBcolorY
                 clOSD.TextString.BackgroundColor.Z = osdTxtBcolorZ
                 clOSD.TextString.PlainText = osdTxtPlain
+                clOSD.TextString.Extension.ChannelName = IIf(osdTxtExChannel <> 0, True, False)
 
                 clList.Add(clOSD)
             Next
@@ -321,8 +324,7 @@ Public Class ClsDBOSDs
     ''' </summary>
     Public Function BackupOSDs(backDir As String) As Boolean
         Dim strJson As String = DataTableToJson(m_OSDsDT.TableName, m_OSDsDT)
-        WriteToFile(backDir & "\" & m_OSDsDT.TableName & (".json"), strJson)
-        Return True
+        Return WriteToFile(backDir & "\" & m_OSDsDT.TableName & (".json"), strJson)
     End Function
 
     ''' <summary>
@@ -332,9 +334,14 @@ Public Class ClsDBOSDs
     Public Function RestoreOSDs(backFile As String) As Boolean
         Try
             Dim dtFromjson As DataTable = JsonToDataTable(ReadFromFile(backFile))
+            dtFromjson.PrimaryKey = New DataColumn() {dtFromjson.Columns(OSDDataColumnsEnum.device_id.ToString), dtFromjson.Columns(OSDDataColumnsEnum.osd_token.ToString)}
             G_DBWorker.TruncateTable(m_OSDsDT.TableName)
-            G_DBWorker.InsertTable(dtFromjson)
+            If Not G_DBWorker.InsertTable(dtFromjson) Then
+                G_DBWorker.InsertTable(m_OSDsDT)
+                Return False
+            End If
             m_OSDsDT = dtFromjson
+            m_OSDsDTDelete.Rows.Clear()
             Return True
         Catch ex As Exception
             Return False
