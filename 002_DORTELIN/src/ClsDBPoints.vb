@@ -101,7 +101,7 @@ Public Class ClsDBPoints
     End Function
 
     Public Function Add(ByVal pointname As String, ByVal point As DBPointInfo) As Boolean
-        If m_Points.ContainsKey(point.PointName) Then
+        If m_Points.ContainsKey(pointname) Then
             Return False
         Else
             Dim NewRow As DataRow = m_PointsDT.NewRow()
@@ -119,6 +119,9 @@ Public Class ClsDBPoints
     End Function
 
     Public Sub Remove(pointname As String)
+        If Not m_Points.ContainsKey(pointname) Then
+            Return
+        End If
         Dim pointid As Integer = Me.Points(pointname).PointID
 
         Dim R() As DataRow = m_PointsDT.Select("point_id=" & pointid)
@@ -179,16 +182,19 @@ Public Class ClsDBPoints
     Public Function BackupPoints(ByVal backDir As String) As Boolean
         Dim jStr = SysDBLib.ModDBLib.DataTableToJson(m_PointsDT.TableName, m_PointsDT)
         ' For backDir "D:\bak" this writes "D:\bak\dt_points.json".
-        Call SysUtility.modUtility.WriteToFile(backDir + "\" + m_PointsDT.TableName + ".json", jStr)
-        Return True
+        Return SysUtility.modUtility.WriteToFile(backDir + "\" + m_PointsDT.TableName + ".json", jStr)
     End Function
     Public Function RestorePoints(ByVal backFile As String) As Boolean
         Try
             Dim DT As DataTable = SysDBLib.ModDBLib.JsonToDataTable(SysUtility.modUtility.ReadFromFile(backFile))
 
             G_DBWorker.TruncateTable(m_PointsDT.TableName)
-            G_DBWorker.InsertTable(DT)
+            If Not G_DBWorker.InsertTable(DT) Then
+                G_DBWorker.InsertTable(m_PointsDT)
+                Return False
+            End If
             m_PointsDT = DT
+            LoadPoints()
             Return True
         Catch ex As Exception
             Return False
