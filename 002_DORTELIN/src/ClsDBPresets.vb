@@ -75,6 +75,7 @@ Public Class ClsDBPresets
 
             ' Rows come in preset_order as loaded. Rows added afterwards follow at the end.
             For Each r In m_PresetsDT.Rows
+                If r.RowState = DataRowState.Deleted Then Continue For
                 ' CType on a DBNull column throws, so every column must hold a value.
                 presetid = CType(r.Item(PresetDataColumnsEnum.preset_id.ToString), Integer)
                 presetname = CType(r.Item(PresetDataColumnsEnum.preset_name.ToString), String)
@@ -202,9 +203,9 @@ Public Class ClsDBPresets
         Dim presetid As Integer
         Dim presetdrs() As DataRow
 
-        ' The name must exist. For an unknown name Presets returns Nothing and reading PresetID
-        ' throws.
+        ' For an unknown name Presets returns Nothing and nothing is removed.
         pinfo = Me.Presets(presetname)
+        If pinfo Is Nothing Then Exit Sub
         presetid = pinfo.PresetID
         presetdrs = m_PresetsDT.Select("preset_id=" & presetid)
         If presetdrs.Count() > 0 Then
@@ -244,8 +245,7 @@ Public Class ClsDBPresets
         Dim strPresets As String
         strPresets = ModDBLib.DataTableToJson(m_PresetsDT.TableName, m_PresetsDT)
         ' For example, backDir "D:\bk" gives "D:\bk\dt_Presets.json".
-        WriteToFile(backDir & "\" & m_PresetsDT.TableName & ".json", strPresets)
-        Return True
+        Return WriteToFile(backDir & "\" & m_PresetsDT.TableName & ".json", strPresets)
     End Function
 
     Public Function RestorePresets(backFile As String) As Boolean
@@ -256,12 +256,17 @@ Public Class ClsDBPresets
             ' leaves the database table untouched.
             strPresets = ReadFromFile(backFile)
             backDT = ModDBLib.JsonToDataTable(strPresets)
+            backDT.PrimaryKey = New DataColumn() {backDT.Columns(PresetDataColumnsEnum.preset_id.ToString)}
 
             'Clear the table
             G_DBWorker.TruncateTable(m_PresetsDT.TableName)
             'Insert the data
-            G_DBWorker.InsertTable(backDT)
+            If Not G_DBWorker.InsertTable(backDT) Then
+                G_DBWorker.InsertTable(m_PresetsDT)
+                Return False
+            End If
             m_PresetsDT = backDT
+            m_PresetsDTDelete.Rows.Clear()
             Return True
         Catch ex As Exception
             Return False
