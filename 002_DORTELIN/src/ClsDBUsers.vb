@@ -68,6 +68,7 @@ Public Class ClsDBUsers
             rows = UsersDT.Select("user_id =" & userinfo.UserID)
             If rows.Length > 0 Then
                 Dim row As DataRow = rows(0)
+                Dim oldValues As Object() = row.ItemArray
                 row(UserDataColumnsEnum.user_name.ToString) = SysUtility.clsUtility.StrToBase64Str(userinfo.Username)
                 row(UserDataColumnsEnum.user_pwd.ToString) = SysUtility.clsUtility.StrToBase64Str(userinfo.Password)
                 row(UserDataColumnsEnum.user_ques.ToString) = userinfo.Question
@@ -75,6 +76,7 @@ Public Class ClsDBUsers
                 If G_DBWorker.UpdateRow(row) Then
                     Return True
                 Else
+                    row.ItemArray = oldValues
                     Return False
                 End If
             Else
@@ -121,7 +123,9 @@ Public Class ClsDBUsers
         Return Nothing
     End Function
     Public Function GetUserID(username As String) As Integer
-        Return GetUserInfo(username).UserID
+        Dim info As DBUserInfo = GetUserInfo(username)
+        If info Is Nothing Then Return -1
+        Return info.UserID
     End Function
     Public Function GetUserCount() As Integer
         Return UsersDT.Rows.Count()
