@@ -70,9 +70,11 @@ Public Class ClsDeviceAbilities
         ptRequest = Marshal.StringToHGlobalAnsi(reqXml)
         iRequestLen = reqXml.Length
 
-        ClsHCNetSDK.NET_DVR_GetDeviceAbility(loginID, 17, ptRequest, iRequestLen, ptResult, iResultLen)
-
-        xmlValue = Marshal.PtrToStringAnsi(ptResult)
+        If ClsHCNetSDK.NET_DVR_GetDeviceAbility(loginID, 17, ptRequest, iRequestLen, ptResult, iResultLen) Then
+            xmlValue = Marshal.PtrToStringAnsi(ptResult)
+        Else
+            xmlValue = String.Empty
+        End If
         ' Both unmanaged buffers are freed only after the reply has been copied into a managed
         ' string.
         Marshal.FreeHGlobal(ptRequest)
