@@ -236,8 +236,7 @@ Public Class ClsDevices
 
     Public Function BackupDevices(backDir As String) As Boolean
         Dim vOutput As String = DataTableToJson(m_DevicesDT.TableName, m_DevicesDT)
-        WriteToFile(backDir & "\" & m_DevicesDT.TableName & ".json", vOutput)
-        Return True
+        Return WriteToFile(backDir & "\" & m_DevicesDT.TableName & ".json", vOutput)
     End Function
 
     Public Function RestoreDevices(backFile As String) As Boolean
@@ -245,8 +244,11 @@ Public Class ClsDevices
             Dim vInput As String = ReadFromFile(backFile)
             Dim vDT As DataTable = JsonToDataTable(vInput)
             G_DBWorker.TruncateTable(m_DevicesDT.TableName)
-            G_DBWorker.InsertTable(vDT)
-            m_DevicesDT = vDT
+            If Not G_DBWorker.InsertTable(vDT) Then
+                G_DBWorker.InsertTable(m_DevicesDT)
+                Return False
+            End If
+            LoadDevices()
             Return True
         Catch ex As Exception
             Return False
