@@ -165,6 +165,14 @@ Public Class PlaybackPlanTests
                 Dim taken = Date.ParseExact(Path.GetFileNameWithoutExtension(Directory.GetFiles(G_Config.PictureFolder)(0)).Split("_"c).Last(), "yyyyMMddHHmmssfff", Nothing)
                 Assert.InRange(taken, start.AddSeconds(-1), start.AddSeconds(10))
                 Assert.Equal(stored, DevicePosition(m.CtlMonitors1.SelectedMonitor.Device.LoginID))
+                ' The slot's end is edited twice before one save, as the slot grid does.
+                Dim act As ClsPlanActions.PlanActionInfo = plan.CDgvActions0.Rows(0).Tag
+                For Each minutes In {6, 7}
+                    act.ActionEndTime = start.AddMinutes(minutes).ToString("HHmmss")
+                    Assert.True(G_Plans.PlanDates.Actions.UpdateAction(act.PlanDateID, act.ActionType, act.ActionStartTime, act))
+                Next
+                Assert.True(G_Plans.PlanDates.Actions.SavePlanActions())
+                Assert.Equal({start.AddMinutes(7).ToString("HHmmss")}, Saved("select act_end_time from dt_plan_acts"))
                 Return True
             End Function}, CloseMain(), {Answer(True)}))
         File.Delete(icon)

@@ -216,8 +216,13 @@ Public Class ClsPlanActions
         '--第一步：查找：plan_date_id，act_type，act_start_time
         drs = GetActionRows(plan_date_id, act_type, act_start_time)
         If drs.Count > 0 Then
+            If (act.PlanDateID <> plan_date_id OrElse act.ActionType <> act_type OrElse act.ActionStartTime <> act_start_time) AndAlso ContainsPlanAction(act.PlanDateID, act.ActionType, act.ActionStartTime) Then
+                Return False
+            End If
             '--第二步：删除
-            m_PlanActionsDTDelete.Rows.Add(drs(0).ItemArray)
+            If m_PlanActionsDTDelete.Select("plan_date_id=" & plan_date_id & " and act_type=" & act_type & " and act_start_time='" & act_start_time & "'").Count <= 0 Then
+                m_PlanActionsDTDelete.Rows.Add(drs(0).ItemArray)
+            End If
             drs(0).Delete()
 
             '--第三步：添加
@@ -329,10 +334,8 @@ Public Class ClsPlanActions
         Dim strJson As String
 
         strJson = DataTableToJson(m_PlanActionsDT.TableName, m_PlanActionsDT)
-        ' The file is backDir\dt_plan_acts.json. Errors from writing are not caught here; when
-        ' nothing is thrown the result is True.
-        WriteToFile(backDir & "\" & m_PlanActionsDT.TableName & ".json", strJson)
-        Return True
+        ' The file is backDir\dt_plan_acts.json.
+        Return WriteToFile(backDir & "\" & m_PlanActionsDT.TableName & ".json", strJson)
 
     End Function
 
@@ -344,10 +347,12 @@ Public Class ClsPlanActions
             ' database as it was.
             tb = JsonToDataTable(ReadFromFile(backFile))
             G_DBWorker.TruncateTable(m_PlanActionsDT.TableName)
-            G_DBWorker.InsertTable(tb)
-            ' The in-memory table is replaced only after truncate and insert both succeed. The new
-            ' table gets no primary key here.
-            m_PlanActionsDT = tb
+            If Not G_DBWorker.InsertTable(tb) Then
+                G_DBWorker.InsertTable(m_PlanActionsDT)
+                Return False
+            End If
+            ' The in-memory table is reloaded only after truncate and insert both succeed.
+            LoadPlanActions()
             Return True
         Catch ex As Exception
             Return False
