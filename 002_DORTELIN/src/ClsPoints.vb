@@ -117,7 +117,7 @@ Public Class ClsPoints
     End Function
 
     Public Function Add(pointname As String, point As PointInfo) As Boolean
-        If m_Points.ContainsKey(point.PointName) Then
+        If m_Points.ContainsKey(pointname) Then
             Return False
         End If
 
@@ -133,6 +133,9 @@ Public Class ClsPoints
     End Function
 
     Public Sub Remove(pointname As String)
+        If Not m_Points.ContainsKey(pointname) Then
+            Return
+        End If
         Dim pointid As Integer = m_Points(pointname).PointID
         Dim frs As DataRow() = m_PointsDT.Select("point_id=" & pointid)
         If frs.Count > 0 Then
@@ -183,8 +186,7 @@ Public Class ClsPoints
 
     Public Function BackupPoints(backDir As String) As Boolean
         Dim vOutput As String = DataTableToJson(m_PointsDT.TableName, m_PointsDT)
-        WriteToFile(backDir & "\" & m_PointsDT.TableName & ".json", vOutput)
-        Return True
+        Return WriteToFile(backDir & "\" & m_PointsDT.TableName & ".json", vOutput)
     End Function
 
     Public Function RestorePoints(backFile As String) As Boolean
@@ -192,8 +194,11 @@ Public Class ClsPoints
             Dim vInput As String = ReadFromFile(backFile)
             Dim vDT As DataTable = JsonToDataTable(vInput)
             G_DBWorker.TruncateTable(m_PointsDT.TableName)
-            G_DBWorker.InsertTable(vDT)
-            m_PointsDT = vDT
+            If Not G_DBWorker.InsertTable(vDT) Then
+                G_DBWorker.InsertTable(m_PointsDT)
+                Return False
+            End If
+            LoadPoints()
             Return True
         Catch ex As Exception
             Return False
