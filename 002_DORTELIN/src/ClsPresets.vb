@@ -35,6 +35,7 @@ Public Class ClsPresets
         Get
             Dim ret As Collection(Of PresetInfo) = New Collection(Of PresetInfo)
             For Each dr As DataRow In m_PresetsDT.Rows
+                If dr.RowState = DataRowState.Deleted Then Continue For
                 Dim preset_id As Integer = CType(dr.Item(PresetDataColumnsEnum.preset_id.ToString), Integer)
                 Dim preset_name As String = CType(dr.Item(PresetDataColumnsEnum.preset_name.ToString), String)
                 Dim preset_value As Integer = CType(dr.Item(PresetDataColumnsEnum.preset_value.ToString), Integer)
@@ -147,6 +148,7 @@ Public Class ClsPresets
     End Function
 
     Public Sub Remove(ByVal presetname As String)
+        If Presets(presetname) Is Nothing Then Exit Sub
         Dim pid As Integer = Presets(presetname).PresetID
         Dim drs() As DataRow
         drs = m_PresetsDT.Select("preset_id=" & pid)
@@ -176,7 +178,7 @@ Public Class ClsPresets
         Dim json As String = SysDBLib.ModDBLib.DataTableToJson(m_PresetsDT.TableName, m_PresetsDT)
         ret = SysUtility.modUtility.WriteToFile(backDir & "\" & m_PresetsDT.TableName & ".json", json)
 
-        Return True
+        Return ret
     End Function
 
     Public Function RestorePresets(ByVal backFile As String) As Boolean
@@ -184,8 +186,11 @@ Public Class ClsPresets
             Dim json As String = SysUtility.modUtility.ReadFromFile(backFile)
             Dim dt As DataTable = SysDBLib.ModDBLib.JsonToDataTable(json)
             G_DBWorker.TruncateTable(m_PresetsDT.TableName)
-            G_DBWorker.InsertTable(dt)
-            m_PresetsDT = dt
+            If Not G_DBWorker.InsertTable(dt) Then
+                G_DBWorker.InsertTable(m_PresetsDT)
+                Return False
+            End If
+            LoadPresets()
             Return True
         Catch ex As Exception
             Return False
