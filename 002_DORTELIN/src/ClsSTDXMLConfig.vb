@@ -22,7 +22,7 @@ Public Class ClsSTDXMLConfig
         xmlCfgInput.lpRequestUrl = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(requeestUrl)
         xmlCfgInput.dwRequestUrlLen = CUInt(dwRequestUrlLen)
         xmlCfgInput.lpInBuffer = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(inputXml)
-        xmlCfgInput.dwInBufferSize = CUInt(inputXml.Length)
+        xmlCfgInput.dwInBufferSize = CUInt(System.Text.Encoding.Default.GetByteCount(inputXml))
 
 
         ' 输出配置
@@ -44,7 +44,7 @@ Public Class ClsSTDXMLConfig
             Return False
         Else
             Dim lpOutBuffer As String = System.Runtime.InteropServices.Marshal.PtrToStringAnsi(xmlCfgOutput.lpOutBuffer)
-            outputXml = System.Text.Encoding.ASCII.GetString(System.Text.Encoding.ASCII.GetBytes(lpOutBuffer))
+            outputXml = lpOutBuffer
             statusXml = System.Runtime.InteropServices.Marshal.PtrToStringAnsi(xmlCfgOutput.lpStatusBuffer)
 
             System.Runtime.InteropServices.Marshal.FreeHGlobal(xmlCfgInput.lpRequestUrl)
