@@ -69,6 +69,7 @@ Public Class ClsUsers
             Dim frs As DataRow() = UsersDT.Select("user_id =" & userinfo.UserID)
             If frs.Length > 0 Then
                 Dim dr As DataRow = frs(0)
+                Dim oldValues As Object() = dr.ItemArray
                 dr.Item(UserDataColumnsEnum.user_name.ToString) = StrToBase64Str(userinfo.Username)
                 dr.Item(UserDataColumnsEnum.user_pwd.ToString) = StrToBase64Str(userinfo.Password)
                 dr.Item(UserDataColumnsEnum.user_ques.ToString) = userinfo.Question
@@ -77,6 +78,7 @@ Public Class ClsUsers
                 If G_DBWorker.UpdateRow(dr) Then
                     Return True
                 Else
+                    dr.ItemArray = oldValues
                     Return False
                 End If
             Else
@@ -126,7 +128,9 @@ Public Class ClsUsers
     End Function
 
     Public Function GetUserID(username As String) As Integer
-        Return GetUserInfo(username).UserID
+        Dim user As UserInfo = GetUserInfo(username)
+        If user Is Nothing Then Return -1
+        Return user.UserID
     End Function
 
     Public Function GetUserCount() As Integer
