@@ -1,5 +1,6 @@
 Public Class CtlAbout
     Public Event ButtonConfirmEvent()
+    Private FontUserManualPrev As Font
     Private Sub BtnConfirm_Click(sender As Object, e As EventArgs) Handles BtnConfirm.Click
         RaiseEvent ButtonConfirmEvent()
     End Sub
@@ -7,6 +8,8 @@ Public Class CtlAbout
     Private Sub LblUserManual_MouseEnter(sender As Object, e As EventArgs) Handles LblUserManual.MouseEnter
         Dim FontUerManual As Font = New Font(LblUserManual.Font.Name, LblUserManual.Font.Size, FontStyle.Bold)
         LblUserManual.Font = FontUerManual
+        If FontUserManualPrev IsNot Nothing Then FontUserManualPrev.Dispose()
+        FontUserManualPrev = FontUerManual
         LblUserManual.ForeColor = Color.Blue
     End Sub
 
@@ -14,6 +17,8 @@ Public Class CtlAbout
         ' This resets to Black, not to any color the label had before MouseEnter.
         Dim FontUerManual As Font = New Font(LblUserManual.Font.Name, LblUserManual.Font.Size, FontStyle.Regular)
         LblUserManual.Font = FontUerManual
+        If FontUserManualPrev IsNot Nothing Then FontUserManualPrev.Dispose()
+        FontUserManualPrev = FontUerManual
         LblUserManual.ForeColor = Color.Black
     End Sub
 
