@@ -47,10 +47,14 @@ Public Class CtlDeviceAbilities
 
         Dim iOutBufferLen As UInt32
         Dim InBufferPtr As IntPtr = Runtime.InteropServices.Marshal.StringToBSTR(strInbuffer)
-        Dim iInBufferLen As UInt32 = System.Text.Encoding.Default.GetBytes(CType(InBufferPtr, Integer)).Length
+        Dim iInBufferLen As UInt32 = System.Text.Encoding.Default.GetBytes(strInbuffer).Length
         Dim OutBufferPtr As IntPtr
 
-        ClsHCNetSDK.NET_DVR_GetDeviceAbility(LoginID, _Abilitytype, InBufferPtr, iInBufferLen, OutBufferPtr, iOutBufferLen)
+        Try
+            ClsHCNetSDK.NET_DVR_GetDeviceAbility(LoginID, _Abilitytype, InBufferPtr, iInBufferLen, OutBufferPtr, iOutBufferLen)
+        Finally
+            Runtime.InteropServices.Marshal.FreeBSTR(InBufferPtr)
+        End Try
     End Sub
 #End Region
 
