@@ -11,6 +11,8 @@ Public Class CtlDeviceLoginInfo
 
     Private m_StrLangModify As String
 
+    Private m_LoadedDevName As String = ""
+
     Private m_Action As ActionEnum
     Public Enum ActionEnum
         AddNew = 0
@@ -40,6 +42,7 @@ Public Class CtlDeviceLoginInfo
         ' method.
         TpIP.Text = G_LangWK.GetUnit("controls").GetUnit("CtlDeviceLoginInfo").GetUnit("tpIP").GetText & pointname
         CTxtDevName.Text = devicename
+        m_LoadedDevName = If(devicename, "").Trim
         CTxtIP.Text = ip
         CTxtPort.Text = CStr(port)
         CTxtUsername.Text = username
@@ -53,8 +56,8 @@ Public Class CtlDeviceLoginInfo
             Exit Sub
         End If
 
-        ' Only a new device must have an unused name, so a modified device can keep its own name.
-        If m_Action = ActionEnum.AddNew Then
+        ' A new device must have an unused name; a modified device may keep its own name.
+        If m_Action = ActionEnum.AddNew OrElse CTxtDevName.Text.Trim <> m_LoadedDevName Then
             If G_Devices.ContainsDeviceName(CTxtDevName.Text.Trim) Then
                 MsgBox(G_LangWK.GetUnit("msgs").GetUnit("00024").GetText, vbOKOnly, G_MSG_TITLE)
                 CTxtDevName.Focus()
@@ -69,7 +72,8 @@ Public Class CtlDeviceLoginInfo
             Exit Sub
         End If
 
-        If CTxtPort.Text.Trim = "" Then
+        Dim portValue As Integer
+        If CTxtPort.Text.Trim = "" OrElse Not Integer.TryParse(CTxtPort.Text.Trim, portValue) Then
             MsgBox(CTxtPort.CaptionL & G_LangWK.GetUnit("msgs").GetUnit("00023").GetText, vbOKOnly, G_MSG_TITLE)
             CTxtPort.Focus()
             Exit Sub
@@ -89,10 +93,10 @@ Public Class CtlDeviceLoginInfo
 
         Dim measAsa As New ClsDBDevices.DBDeviceInfo
         With measAsa
-            ' Integer.Parse throws on port text that is not a whole number within Integer range.
-            ' Only emptiness is checked above.
+            ' The port text was parsed into portValue above.
+            ' Empty or non-numeric text is rejected there.
             .LoginID = HCLoginDevice(CTxtIP.Text.Trim,
-                                     CStr(Integer.Parse(CTxtPort.Text.Trim)),
+                                     CStr(portValue),
                                      CTxtUsername.Text,
                                      CTxtPassword.Text,
                                      Nothing,
@@ -107,7 +111,7 @@ Public Class CtlDeviceLoginInfo
                 ClsHCNetSDK.NET_DVR_Logout_V30(measAsa.LoginID)
 
                 measAsa.DeviceName = CTxtDevName.Text
-                measAsa.DevicePort = Integer.Parse(CTxtPort.Text.Trim)
+                measAsa.DevicePort = portValue
                 measAsa.DeviceIP = CTxtIP.Text.Trim
                 measAsa.UserName = CTxtUsername.Text
                 measAsa.Password = CTxtPassword.Text
