@@ -10,7 +10,9 @@ Public Class CtlImage
             Return PicImage.Image
         End Get
         Set(value As Image)
+            Dim oldImage As Image = PicImage.Image
             PicImage.Image = value
+            If oldImage IsNot Nothing AndAlso oldImage IsNot value Then oldImage.Dispose()
         End Set
     End Property
 
@@ -60,7 +62,7 @@ Public Class CtlImage
     Public Sub OpenFile()
         Dim openFileDialog As New OpenFileDialog()
 
-        Dim filter As String = "BMP|*.bmp;*dip"
+        Dim filter As String = "BMP|*.bmp;*.dib"
         filter &= "|JPEG|*.jpg;*.jpeg;*.jpe;*.jfif"
         filter &= "|GIF|*.gif"
         filter &= "|TIFF|*.tif;*tiff"
@@ -68,7 +70,7 @@ Public Class CtlImage
         filter &= "|ICO|*.ico"
         filter &= "|HEIC|*.heic;*hif"
         filter &= "|WEBP|*.webp"
-        filter &= "|All Image Files|*.jpg;*.jpeg;*.jpe;*.jfif;*.bmp;*dip;*.gif;*.tif;*tiff;*.png;*.ico;*.heic;*hif;*.webp"
+        filter &= "|All Image Files|*.jpg;*.jpeg;*.jpe;*.jfif;*.bmp;*.dib;*.gif;*.tif;*tiff;*.png;*.ico;*.heic;*hif;*.webp"
         filter &= "|All Files|*.*"
 
         openFileDialog.Title = TsmiOpen.Text
@@ -79,8 +81,12 @@ Public Class CtlImage
         openFileDialog.RestoreDirectory = True
 
         If openFileDialog.ShowDialog(Me) = DialogResult.OK Then
-            Me.FileName = openFileDialog.FileName
-            OpenFile(openFileDialog.FileName)
+            Try
+                OpenFile(openFileDialog.FileName)
+                Me.FileName = openFileDialog.FileName
+            Catch ex As Exception
+                MessageBox.Show(Me, ex.Message, TsmiOpen.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End If
     End Sub
 
@@ -96,7 +102,7 @@ Public Class CtlImage
     Private Sub TsmiOpen_Click(sender As Object, e As EventArgs) Handles TsmiOpen.Click
         Dim openFileDialog As New OpenFileDialog()
 
-        Dim filter As String = "BMP|*.bmp;*dip"
+        Dim filter As String = "BMP|*.bmp;*.dib"
         filter &= "|JPEG|*.jpg;*.jpeg;*.jpe;*.jfif"
         filter &= "|GIF|*.gif"
         filter &= "|TIFF|*.tif;*tiff"
@@ -104,7 +110,7 @@ Public Class CtlImage
         filter &= "|ICO|*.ico"
         filter &= "|HEIC|*.heic;*hif"
         filter &= "|WEBP|*.webp"
-        filter &= "|All Image Files|*.jpg;*.jpeg;*.jpe;*.jfif;*.bmp;*dip;*.gif;*.tif;*tiff;*.png;*.ico;*.heic;*hif;*.webp"
+        filter &= "|All Image Files|*.jpg;*.jpeg;*.jpe;*.jfif;*.bmp;*.dib;*.gif;*.tif;*tiff;*.png;*.ico;*.heic;*hif;*.webp"
         filter &= "|All Files|*.*"
 
         openFileDialog.Title = TsmiOpen.Text
@@ -113,8 +119,13 @@ Public Class CtlImage
         openFileDialog.RestoreDirectory = True
 
         If openFileDialog.ShowDialog(Me) = DialogResult.OK Then
-            Me.FileName = openFileDialog.FileName
-            Me.Image = Drawing.Image.FromFile(openFileDialog.FileName)
+            Try
+                Dim loadedImage As Image = Drawing.Image.FromFile(openFileDialog.FileName)
+                Me.FileName = openFileDialog.FileName
+                Me.Image = loadedImage
+            Catch ex As Exception
+                MessageBox.Show(Me, ex.Message, TsmiOpen.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End If
     End Sub
 
