@@ -30,8 +30,10 @@ Public Class CtlImageColor
         Dim ImageColor(3) As Integer
 
 
-        ' The outputs start at 0, so any value the call leaves unset shows as the slider minimum.
-        ClsHCNetSDK.NET_DVR_ClientGetVideoEffect(PlayHandle, Brightness, Contrast, Saturation, Tone)
+        ' If the call fails no result is set, so the sliders keep their current values.
+        If Not ClsHCNetSDK.NET_DVR_ClientGetVideoEffect(PlayHandle, Brightness, Contrast, Saturation, Tone) Then
+            Return
+        End If
 
         ImageColor(0) = Brightness
         ImageColor(1) = Contrast
@@ -44,6 +46,9 @@ Public Class CtlImageColor
     Private Sub m_VideoEffectBW_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles m_VideoEffectBW.RunWorkerCompleted
         ' Reading e.Result rethrows any exception raised in DoWork.
         Dim ImageColor() As Integer = CType(e.Result, Integer())
+        If ImageColor Is Nothing Then
+            Return
+        End If
 
         Dim Brightness As Integer = ImageColor(0)
         Dim Contrast As Integer = ImageColor(1)
