@@ -93,9 +93,13 @@ Partial Public Class CtlMonitor
             For Each cChkOSD As CtlCheckBox In m_CChkOSD
                 If cChkOSD.Tag Is Nothing Then
                     osd = New ClsOSD.OSDStructure
-                    ' osdNum counts only boxes without a Tag, so new tokens are numbered from 000
-                    ' on every click. For example, the eighth new box gets DORTELINOsd_007.
+                    ' osdNum starts at 000 and skips any token already held by a box, by G_OSDs
+                    ' or by the camera, so a new box never takes an existing token.
                     osd.Token = "DORTELINOsd_" & CStr(osdNum).PadLeft(3, "0")
+                    Do While OSDTokenInUse(osd.Token)
+                        osdNum += 1
+                        osd.Token = "DORTELINOsd_" & CStr(osdNum).PadLeft(3, "0")
+                    Loop
                     osd.Type = "Text"
                     osd.Position.Type = "Custom"
                     osd.TextString.Type = "Plain"
@@ -198,6 +202,14 @@ Partial Public Class CtlMonitor
         m_SetOSDBW.RunWorkerAsync()
 
     End Sub
+
+    Private Function OSDTokenInUse(ByVal token As String) As Boolean
+        For Each cChkOSD As CtlCheckBox In m_CChkOSD
+            If cChkOSD.Tag IsNot Nothing AndAlso DirectCast(cChkOSD.Tag, ClsOSD.OSDStructure).Token = token Then Return True
+        Next
+        If G_OSDs.ContainsOSD(Device.DeviceID, token) Then Return True
+        Return Device.ONVIF.MediaConf.OSD.OSDs.ContainsKey(token)
+    End Function
 
     Private Sub BtnOSDInfoCancel_Click(sender As Object, e As EventArgs) Handles BtnOSDInfoCancel.Click
         SetOSDControl(False)
@@ -314,6 +326,9 @@ Partial Public Class CtlMonitor
     ''' </summary>
     Private Sub m_SetOSDBW_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles m_SetOSDBW.RunWorkerCompleted
 
+        If e.Error IsNot Nothing Then
+            RaiseEvent MonitorPromptMsgEvent(e.Error.Message)
+        End If
         LoadOSDInfo()
         RaiseEvent MonitorOSDReLoaded(MonitorIndex, m_DevInfo)
     End Sub
