@@ -157,6 +157,9 @@ Public Class DeviceTreeTests
                 editor.TvMonitorPoints.SelectedNode = pt
                 TypeLabel(pt, "Yard")
                 Assert.Equal({"Yard"}, Saved("dt_points", "point_name"))
+                ' An emptied name is not taken.
+                TypeLabel(pt, "")
+                Assert.Equal({"Yard"}, Saved("dt_points", "point_name"))
                 Return Later(m, Sub() editor.BtnDelete.PerformClick())
             End Function,
             Answer(True),

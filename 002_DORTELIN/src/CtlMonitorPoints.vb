@@ -398,12 +398,14 @@ Public Class CtlMonitorPoints
     End Function
     Private Function StartTalk(ByRef pDevice As DEVICE_INFO) As Boolean
 
-        Dim pIntPtr As IntPtr = New IntPtr()
+        Dim pIntPtr As IntPtr = Marshal.AllocHGlobal(Marshal.SizeOf(pDevice))
         Marshal.StructureToPtr(pDevice, pIntPtr, False)
         If pIntPtr = Nothing Then
             Return False
         End If
-        If m_lTalkHandle = Nothing Then
+        Marshal.DestroyStructure(pIntPtr, GetType(DEVICE_INFO))
+        Marshal.FreeHGlobal(pIntPtr)
+        If m_lTalkHandle <> Nothing Then
             Return False
         End If
         m_lTalkHandle = New IntPtr(H264_DVR_StartLocalVoiceCom(pDevice.LoginID))
@@ -414,7 +416,7 @@ Public Class CtlMonitorPoints
         Return False
     End Function
     Private Function StopTalk(ByRef pDevice As DEVICE_INFO) As Boolean
-        If m_lTalkHandle = Nothing Then
+        If m_lTalkHandle <> Nothing Then
             H264_DVR_StopVoiceCom(m_lTalkHandle.ToInt32())
             m_lTalkHandle = Nothing
             Return True
@@ -796,7 +798,9 @@ Public Class CtlMonitorPoints
         If e.Node.Name.StartsWith(TreeNodeTypeEnum.Point.ToString()) Then
             Dim point As ClsDBPoints.DBPointInfo = e.Node.Tag
             ' A name already used by any area cancels the edit and keeps the old text.
-            If Not String.IsNullOrEmpty(e.Label) AndAlso G_Points.ContainsPointName(e.Label) Then
+            If e.Label IsNot Nothing AndAlso e.Label.Length = 0 Then
+                e.CancelEdit = True
+            ElseIf Not String.IsNullOrEmpty(e.Label) AndAlso G_Points.ContainsPointName(e.Label) Then
                 MsgBox("名称已存在！", MsgBoxStyle.Information, G_MSG_TITLE)
                 e.CancelEdit = True
             Else
@@ -1218,8 +1222,8 @@ Public Class CtlMonitorPoints
     End Sub
 
     Private Sub TvMonitorPoints_BeforeLabelEdit(sender As Object, e As System.Windows.Forms.NodeLabelEditEventArgs) Handles TvMonitorPoints.BeforeLabelEdit
-        ' The top-level node cannot be renamed.
-        If e.Node.Level = 0 Then
+        ' The top-level node cannot be renamed, and only area nodes are renamed in place.
+        If e.Node.Level = 0 OrElse Not e.Node.Name.StartsWith(TreeNodeTypeEnum.Point.ToString()) Then
             e.CancelEdit = True
         End If
     End Sub
