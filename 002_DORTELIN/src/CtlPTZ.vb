@@ -390,7 +390,7 @@ Public Class CtlPTZ
         End If
         ' Before any row has been hovered, Tag is Nothing and IsNumeric fails, so nothing is sent.
         If IsNumeric(Me.PlPresetButton.Tag) AndAlso CInt(Me.PlPresetButton.Tag) >= 0 Then
-            If Not (ClsHCNetSDK.NET_DVR_PTZPreset_Other(Me.LoginID, 1, 39, Convert.ToUInt32(Decimal.Truncate(CInt(Me.PlPresetButton.Tag) + 1)))) Then
+            If Not (ClsHCNetSDK.NET_DVR_PTZPreset_Other(Me.LoginID, Me.Channel, 39, Convert.ToUInt32(Decimal.Truncate(CInt(Me.PlPresetButton.Tag) + 1)))) Then
                 RaiseEvent PTZPresetEvent(Convert.ToUInt32(Decimal.Truncate(CInt(Me.PlPresetButton.Tag) + 1)), PresetActionEnum.GOTO_PRESET, False, ClsHCNetSDK.NET_DVR_GetLastErrorMsg)
             Else
                 RaiseEvent PTZPresetEvent(Convert.ToUInt32(Decimal.Truncate(CInt(Me.PlPresetButton.Tag) + 1)), PresetActionEnum.GOTO_PRESET, True, String.Empty)
@@ -411,7 +411,7 @@ Public Class CtlPTZ
         ' AndAlso short-circuits, so the confirmation only appears for a valid row. "#x#" in the
         ' text becomes the preset number, e.g. row 4 gives "5".
         If IsNumeric(Me.PlPresetButton.Tag) AndAlso CInt(Me.PlPresetButton.Tag) >= 0 AndAlso MsgBox(Replace(G_LangWK.GetUnit("msgs").GetUnit("00027").GetText, "#x#", CInt(Me.PlPresetButton.Tag) + 1), MsgBoxStyle.YesNo, G_MSG_TITLE) = MsgBoxResult.Yes Then
-            If Not (ClsHCNetSDK.NET_DVR_PTZPreset_Other(Me.LoginID, 1, 8, Convert.ToUInt32(Decimal.Truncate(CInt(Me.PlPresetButton.Tag) + 1)))) Then
+            If Not (ClsHCNetSDK.NET_DVR_PTZPreset_Other(Me.LoginID, Me.Channel, 8, Convert.ToUInt32(Decimal.Truncate(CInt(Me.PlPresetButton.Tag) + 1)))) Then
                 RaiseEvent PTZPresetEvent(Convert.ToUInt32(Decimal.Truncate(CInt(Me.PlPresetButton.Tag) + 1)), PresetActionEnum.SET_PRESET, False, ClsHCNetSDK.NET_DVR_GetLastErrorMsg)
             Else
                 RaiseEvent PTZPresetEvent(Convert.ToUInt32(Decimal.Truncate(CInt(Me.PlPresetButton.Tag) + 1)), PresetActionEnum.SET_PRESET, True, String.Empty)
@@ -432,7 +432,7 @@ Public Class CtlPTZ
         End If
         ' Same guard and confirmation as setting, using message 00028.
         If IsNumeric(Me.PlPresetButton.Tag) AndAlso CInt(Me.PlPresetButton.Tag) >= 0 AndAlso MsgBox(Replace(G_LangWK.GetUnit("msgs").GetUnit("00028").GetText, "#x#", CInt(Me.PlPresetButton.Tag) + 1), MsgBoxStyle.YesNo, G_MSG_TITLE) = MsgBoxResult.Yes Then
-            If Not (ClsHCNetSDK.NET_DVR_PTZPreset_Other(Me.LoginID, 1, 9, Convert.ToUInt32(Decimal.Truncate(CInt(Me.PlPresetButton.Tag) + 1)))) Then
+            If Not (ClsHCNetSDK.NET_DVR_PTZPreset_Other(Me.LoginID, Me.Channel, 9, Convert.ToUInt32(Decimal.Truncate(CInt(Me.PlPresetButton.Tag) + 1)))) Then
                 RaiseEvent PTZPresetEvent(Convert.ToUInt32(Decimal.Truncate(CInt(Me.PlPresetButton.Tag) + 1)), PresetActionEnum.CLE_PRESET, False, ClsHCNetSDK.NET_DVR_GetLastErrorMsg)
             Else
                 RaiseEvent PTZPresetEvent(Convert.ToUInt32(Decimal.Truncate(CInt(Me.PlPresetButton.Tag) + 1)), PresetActionEnum.CLE_PRESET, True, String.Empty)
@@ -451,7 +451,7 @@ Public Class CtlPTZ
             SysMsgBox(G_LangWK.GetUnit("controls").GetUnit("CtlPTZ").GetUnit("msgs").GetUnit("000").GetText, FrmMsgBox.SysMsgBoxStyle.SysMsgBoxIsAutoClose, G_MSG_TITLE)
             Exit Sub
         End If
-        result = ClsHCNetSDK.NET_DVR_PTZPreset_Other(Me.LoginID, 1, 39, Convert.ToUInt32(Decimal.Truncate(preset.PresetValue)))
+        result = ClsHCNetSDK.NET_DVR_PTZPreset_Other(Me.LoginID, Me.Channel, 39, Convert.ToUInt32(Decimal.Truncate(preset.PresetValue)))
         If Not result Then
             RaiseEvent PTZCustomPresetEvent(Convert.ToUInt32(Decimal.Truncate(preset.PresetValue)), PresetActionEnum.GOTO_PRESET, False, ClsHCNetSDK.NET_DVR_GetLastErrorMsg)
         Else
