@@ -102,7 +102,10 @@ Public Class CtlSADPList
     ''' </summary>
     Private Sub AddDeviceInfoToSADPList()
         While (m_DeviceInfoQueue.Count > 0)
-            Dim tmpDeviceInfo = m_DeviceInfoQueue.Dequeue
+            Dim tmpDeviceInfo As ClsSADP.SADP_DEVICE_INFO_V40
+            SyncLock m_DeviceInfoQueue
+                tmpDeviceInfo = m_DeviceInfoQueue.Dequeue
+            End SyncLock
             'Check Mac
             For Each row As DataGridViewRow In CDgvSADPList.Rows
                 Try
@@ -126,9 +129,9 @@ Public Class CtlSADPList
                 ' rows give "005". PadLeft never truncates, so the 1000th device shows "1000".
                 Dim id As String = CStr(CDgvSADPList.Rows.Count + 1).PadLeft(3, "0")
                 Dim type As String = System.Text.Encoding.ASCII.GetString(tmpDeviceInfo.struSadpDeviceInfo.szSeries)
-                ' This compares the character '1' (byte 49), not the byte value 1. That byte value
+                ' This compares the byte value 1, not the character '1' (byte 49). That byte value
                 ' is shown as not active and anything else as activated.
-                Dim status As String = IIf(Chr(tmpDeviceInfo.struSadpDeviceInfo.byActivated) = "1", notactive, activated)
+                Dim status As String = IIf(tmpDeviceInfo.struSadpDeviceInfo.byActivated = 1, notactive, activated)
                 Dim ip As String = System.Text.Encoding.ASCII.GetString(tmpDeviceInfo.struSadpDeviceInfo.szIPv4Address)
                 Dim ipv4_gateway As String = System.Text.Encoding.ASCII.GetString(tmpDeviceInfo.struSadpDeviceInfo.szIPv4Gateway)
                 Dim port As String = tmpDeviceInfo.struSadpDeviceInfo.dwPort
@@ -188,7 +191,9 @@ Public Class CtlSADPList
     Private Sub DeviceFindCallBack(ByVal lpDeviceInfoV40 As ClsSADP.SADP_DEVICE_INFO_V40, ByVal pUserData As IntPtr)
         ' This only queues the device. Rows are added later, in AddDeviceInfoToSADPList on the
         ' timer tick, which runs on the UI thread.
-        m_DeviceInfoQueue.Enqueue(lpDeviceInfoV40)
+        SyncLock m_DeviceInfoQueue
+            m_DeviceInfoQueue.Enqueue(lpDeviceInfoV40)
+        End SyncLock
     End Sub
 
     ''' <summary>
@@ -213,7 +218,11 @@ Public Class CtlSADPList
     Private Sub BtnRefresh_Click(sender As Object, e As EventArgs) Handles BtnRefresh.Click
         ' Resetting the counter gives a full 60-tick countdown after a manual refresh.
         m_AutoRefreshInterval = 0
-        AllowToPassFW()
+        Try
+            AllowToPassFW()
+        Catch ex As Exception
+            ClsLog.WriteLog(ex.Message)
+        End Try
         SADPStart()
     End Sub
 
@@ -236,6 +245,7 @@ Public Class CtlSADPList
     Public Sub LoadDeviceInfoToSADPDeviceInfoForm(gridrow As DataGridViewRow)
         ' Assigning a new instance to a WithEvents field moves the Handles binding to it, so
         ' DeviceModifiedEvent is heard only from the latest form.
+        If m_FrmSADPDeviceInfo IsNot Nothing Then m_FrmSADPDeviceInfo.Dispose()
         m_FrmSADPDeviceInfo = New FrmSADPDeviceInfo
         m_FrmSADPDeviceInfo.SetLang()
         m_FrmSADPDeviceInfo.LoadDeviceInfo(gridrow.Cells(SADPInfoColumnEnum.mac.ToString).Value, gridrow.Cells(SADPInfoColumnEnum.software_version.ToString).Value _
