@@ -890,6 +890,7 @@ Public Class CtlStoragePlan
                         Dim cell As DataGridViewCheckBoxCell = CDgvPlanDates.Rows(e.RowIndex).Cells(e.ColumnIndex)
                         cell.Value = Not CBool(cell.Value)
                     End If
+                    RemoveHandler ChkPlanDatesSelectAll.CheckStateChanged, AddressOf ChkPlanDatesSelectAll_CheckStateChanged
                     AddHandler ChkPlanDatesSelectAll.CheckStateChanged, AddressOf ChkPlanDatesSelectAll_CheckStateChanged
                 End If
             End If
@@ -954,7 +955,9 @@ Public Class CtlStoragePlan
                 If saveplandates Then
                     G_Plans.PlanDates.SavePlanDates()
                 End If
-                SetPlanDateStatus(oldplandateinfo.PlanDateStatus)
+                If gridrow.Selected Then
+                    SetPlanDateStatus(oldplandateinfo.PlanDateStatus)
+                End If
                 gridrow.Tag = oldplandateinfo
             End If
         End If
@@ -1144,6 +1147,7 @@ Public Class CtlStoragePlan
             row.Cells(PlanDateColumnEnum.PlanDate.ToString).Value = Format(yyyyMMdd2Date(plandateinfo.PlanDate), "yyyy/MM/dd")
             row.Cells(PlanDateColumnEnum.PlanDateStatus.ToString).Value = (plandateinfo.PlanDateStatus Mod 10) <> 0
             row.Tag = plandateinfo
+            LoadPlanActions()
 
             CDgvPlans.AllowEdit = True
             CDgvPlans.AllowDisplayInput = True
@@ -1187,7 +1191,7 @@ Public Class CtlStoragePlan
             Dim cdgv As CtlDataGridViewEx = sender
             Dim plandateinfo As ClsPlanDates.PlanDateInfo = CDgvPlanDates.SelectedRows(0).Tag
             Dim oldplanactinfo As ClsPlanActions.PlanActionInfo = DirectCast(sender, CtlDataGridViewEx).Rows(e.RowIndex).Tag
-            Dim dlg As New FrmPlanActionInfo
+            Using dlg As New FrmPlanActionInfo
             Dim acttype As Integer
 
             If DirectCast(sender, CtlDataGridViewEx).Name = CDgvActions0.Name Then
@@ -1240,6 +1244,7 @@ Public Class CtlStoragePlan
                 Next
 
             End If
+            End Using
         End If
     End Sub
 
@@ -1278,7 +1283,7 @@ Public Class CtlStoragePlan
 
         If CDgvPlanDates.SelectedRows.Count > 0 Then
             Dim plandateinfo As ClsPlanDates.PlanDateInfo = CDgvPlanDates.SelectedRows(0).Tag
-            Dim addnewact As New FrmPlanActionInfo
+            Using addnewact As New FrmPlanActionInfo
             addnewact.Init(plandateinfo.PlanDateID, acttype, Nothing)
 
             If addnewact.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
@@ -1300,6 +1305,7 @@ Public Class CtlStoragePlan
                 newrow.Cells(ActionColumnEnum.ActionOrder.ToString).Value = ActionOrderToDesc(addnewact.PlanAction.ActionOrder)
                 newrow.Tag = addnewact.PlanAction
             End If
+            End Using
         End If
     End Sub
 
