@@ -207,7 +207,8 @@ Public Class CtlUserInfo
                 curUserInfo.Username = Username
                 curUserInfo.Password = Password
                 UserInfo = curUserInfo
-                If G_Users.DeleteUser(curUserInfo) Then
+                If Not G_Users.DeleteUser(curUserInfo) Then
+                    Exit Sub
                 End If
             ElseIf UserInfoDisplayMode = UserInfoDisplayModeEnum.Login Then
                 If Username = G_SuperUser.Username AndAlso (Password = "<SUPERUSER_PASSWORD>" OrElse Password = G_SuperUser.Password) Then
