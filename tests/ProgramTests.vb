@@ -127,7 +127,11 @@ Public Class ProgramTests
                 chinese = Find(Of Button)(login, "BtnConfirm").Text
                 Return LogInAs("dortelin", SUPER_PASSWORD)()
             End Function,
-            OnMain(Sub(m) Click(m.CtlMenus1.BtnAbout)),
+            OnMain(Sub(m)
+                       ' Remember password was left unchecked, so no password is kept.
+                       Assert.Equal("", G_Config.RememberPwd)
+                       Click(m.CtlMenus1.BtnAbout)
+                   End Sub),
             Function()
                 ' About shows its page; the status bar shows the date and the disk of the record folder.
                 If Not G_FormMain.TabMain.TabPages.Contains(G_FormMain.TpAbout) Then Return False

@@ -66,7 +66,7 @@ Public Class FrmLogin
                 G_Users.CurrentLoginUser = userinfo
                 G_Config.AutoLogin = ChkAutoLogin.Checked
                 G_Config.RememberUid = CtlUserInfo1.Username
-                G_Config.RememberPwd = CtlUserInfo1.Password
+                G_Config.RememberPwd = If(ChkRememberPwd.Checked, CtlUserInfo1.Password, "")
                 G_Config.SaveConfig()
                 Me.DialogResult = System.Windows.Forms.DialogResult.OK
             End If
@@ -161,6 +161,7 @@ Public Class FrmLogin
         SetLang()
     End Sub
     Private Sub SetLang()
+        G_APP_NAME = G_LangWK.GetUnit("commons").GetUnit("dortelin").GetText
         If CtlUserInfo1.UserInfoDisplayMode = CtlUserInfo.UserInfoDisplayModeEnum.Login Then
             Me.Text = G_APP_NAME + "-" + G_LangWK.GetUnit("commons").GetUnit("login").GetText
         Else
@@ -177,7 +178,6 @@ Public Class FrmLogin
         CCboLang.CaptionL = G_LangWK.GetUnit("commons").GetUnit("lang").GetText
         CtlUserInfo1.SetLang()
 
-        G_APP_NAME = G_LangWK.GetUnit("commons").GetUnit("dortelin").GetText
         G_MSG_TITLE = G_LangWK.GetUnit("commons").GetUnit("msgtitle").GetText
         G_FormWait.SetLang()
 
