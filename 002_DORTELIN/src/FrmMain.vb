@@ -42,9 +42,7 @@ Public Class FrmMain
     Private m_StoPlanActions1 As Dictionary(Of Integer, ClsPlanActions.PlanActionInfo)
 
     Private Function MessCallBack(ByVal lLoginID As Integer, ByVal pBuf As String, ByVal dwBufLen As UInteger, ByVal dwUser As IntPtr) As Boolean
-        Dim f As New FrmMain
-        System.Runtime.InteropServices.Marshal.PtrToStructure(dwUser, f)
-        Return f.DealwithAlarm(lLoginID, pBuf, dwBufLen)
+        Return DealwithAlarm(lLoginID, pBuf, dwBufLen)
     End Function
 
     Public Sub New()
@@ -212,7 +210,9 @@ Public Class FrmMain
         For Each devInfo As ClsDBDevices.DBDeviceInfo In G_Devices.Devices
             If devInfo.LoginID = lLoginID Then
                 ClsXMSDK.H264_DVR_Logout(lLoginID)
-                G_DisDeviceInfos.Add(devInfo.DeviceID, devInfo)
+                SyncLock G_DisDeviceInfos
+                    G_DisDeviceInfos.Add(devInfo.DeviceID, devInfo)
+                End SyncLock
                 Exit For
             End If
         Next
@@ -224,7 +224,11 @@ Public Class FrmMain
 
     Public Sub ReConnect(ByVal source As Object, ByVal e As System.Timers.ElapsedEventArgs)
         ' The loop walks a copy because successful logins remove entries from the queue.
-        For Each devInfo As ClsDBDevices.DBDeviceInfo In G_DisDeviceInfos.Values.ToArray
+        Dim pending() As ClsDBDevices.DBDeviceInfo
+        SyncLock G_DisDeviceInfos
+            pending = G_DisDeviceInfos.Values.ToArray
+        End SyncLock
+        For Each devInfo As ClsDBDevices.DBDeviceInfo In pending
             Dim DeviceIP As String = devInfo.DeviceIP
             Dim DevicePort As String = devInfo.DevicePort
             Dim UserName As String = devInfo.UserName
@@ -236,23 +240,32 @@ Public Class FrmMain
             ' A login ID above 0 means success. The device leaves the queue and its alarm channel
             ' is set up again.
             If lLoginID > 0 Then
-                G_DisDeviceInfos.Remove(devInfo.DeviceID)
+                devInfo.LoginID = lLoginID
+                SyncLock G_DisDeviceInfos
+                    G_DisDeviceInfos.Remove(devInfo.DeviceID)
+                End SyncLock
                 ClsXMSDK.H264_DVR_SetupAlarmChan(lLoginID)
             Else
                 Dim nErr As Integer = ClsXMSDK.H264_DVR_GetLastError()
                 If nErr = -11301 Then
+                    SyncLock G_DisDeviceInfos
+                        G_DisDeviceInfos.Remove(devInfo.DeviceID)
+                    End SyncLock
                     MessageBox.Show("Password Error")
-                    Exit Sub
+                    Continue For
                 ElseIf nErr = -11302 Then
+                    SyncLock G_DisDeviceInfos
+                        G_DisDeviceInfos.Remove(devInfo.DeviceID)
+                    End SyncLock
                     MessageBox.Show("User Not Exist")
-                    Exit Sub
+                    Continue For
                 End If
-                ' Any failed login ends this pass and leaves later devices for the next tick. The
-                ' timer keeps running.
+                ' Any other failed login ends this pass and leaves later devices for the next tick.
+                ' The timer keeps running.
                 Exit Sub
             End If
         Next
-        ' The timer stops only once every queued device has logged in again.
+        ' The timer stops only once the queue is empty.
         If G_DisDeviceInfos.Count = 0 Then
             m_TmrDisconnect.Enabled = False
             m_TmrDisconnect.Stop()
@@ -427,11 +440,13 @@ Public Class FrmMain
         CtlMenus1.SetStreamDealy(CtlMonitors1.Monitors(index).StreamType, CtlMonitors1.Monitors(index).DelayTime)
 
         '增加连接设备
-        If G_ConnectingDevices.ContainsKey(devInfo.DeviceID) Then
-            G_ConnectingDevices(devInfo.DeviceID) += 1
-        Else
-            G_ConnectingDevices.Add(devInfo.DeviceID, 1)
-        End If
+        SyncLock G_ConnectingDevices
+            If G_ConnectingDevices.ContainsKey(devInfo.DeviceID) Then
+                G_ConnectingDevices(devInfo.DeviceID) += 1
+            Else
+                G_ConnectingDevices.Add(devInfo.DeviceID, 1)
+            End If
+        End SyncLock
         ' The newest entry goes on row 0 and is scrolled into view. Only one cell value is given
         ' here, and the rest are set by column name below.
         CDgvMain.Rows.Insert(rIndex, New Object() {""})
@@ -454,11 +469,13 @@ Public Class FrmMain
         CtlMenus1.SetStreamDealy(CtlMonitors1.Monitors(index).StreamType, CtlMonitors1.Monitors(index).DelayTime)
 
         '更新连接设备
-        If G_ConnectingDevices.ContainsKey(devInfo.DeviceID) Then
-            G_ConnectingDevices(devInfo.DeviceID) += 1
-        Else
-            G_ConnectingDevices.Add(devInfo.DeviceID, 1)
-        End If
+        SyncLock G_ConnectingDevices
+            If G_ConnectingDevices.ContainsKey(devInfo.DeviceID) Then
+                G_ConnectingDevices(devInfo.DeviceID) += 1
+            Else
+                G_ConnectingDevices.Add(devInfo.DeviceID, 1)
+            End If
+        End SyncLock
         CDgvMain.Rows.Insert(rIndex, New Object() {""})
         Dim row As DataGridViewRow = CDgvMain.Rows(rIndex)
         row.Cells(colType.Name).Value = G_LangWK.GetUnit("commons").GetUnit("video").GetText()
@@ -475,12 +492,14 @@ Public Class FrmMain
         Dim rIndex As Integer = 0
 
         '更新连接设备
-        If G_ConnectingDevices.ContainsKey(devInfo.DeviceID) Then
-            G_ConnectingDevices(devInfo.DeviceID) -= 1
-            If G_ConnectingDevices(devInfo.DeviceID) <= 0 Then
-                G_ConnectingDevices.Remove(devInfo.DeviceID)
+        SyncLock G_ConnectingDevices
+            If G_ConnectingDevices.ContainsKey(devInfo.DeviceID) Then
+                G_ConnectingDevices(devInfo.DeviceID) -= 1
+                If G_ConnectingDevices(devInfo.DeviceID) <= 0 Then
+                    G_ConnectingDevices.Remove(devInfo.DeviceID)
+                End If
             End If
-        End If
+        End SyncLock
         
         CDgvMain.Rows.Insert(rIndex, New Object() {""})
         Dim row As DataGridViewRow = CDgvMain.Rows(rIndex)
@@ -517,8 +536,10 @@ Public Class FrmMain
             End If
         ElseIf button = ctlMenus.ButtonClickEnum.SignOut Then
             ' End stops the process at once without raising FormClosing or FormClosed. The cleanup
-            ' in SignOut is all that runs, and the close prompt is not shown a second time.
+            ' in SignOut and UninstallNPF are all that run, and the close prompt is not shown a
+            ' second time.
             If SignOut() = True Then
+                UninstallNPF()
                 End
             Else
                 Exit Sub
@@ -1052,9 +1073,13 @@ Public Class FrmMain
         ' 14:05:09 becomes 140509, and a window "080000" to "180000" runs from 80000 to 180000
         ' with both ends inclusive.
         Dim timeNow As Long = Format(Now, "HHmmss")
+        Dim connecting() As Integer
+        SyncLock G_ConnectingDevices
+            connecting = G_ConnectingDevices.Keys.ToArray
+        End SyncLock
 
         '移除已完成的计划
-        For Each deviceID As Integer In G_ConnectingDevices.Keys.ToArray
+        For Each deviceID As Integer In connecting
             If m_StoPlanActions0.ContainsKey(deviceID) Then
                 planActionInfo = m_StoPlanActions0(deviceID)
                 planDateInfo = G_Plans.PlanDates.GetPlanDateInfo(planActionInfo.PlanDateID)
@@ -1074,7 +1099,7 @@ Public Class FrmMain
         Next
 
         '添加新计划
-        For Each deviceID As Integer In G_ConnectingDevices.Keys
+        For Each deviceID As Integer In connecting
             planInfo = G_Plans.GetPlanInfo(deviceID, True)
             If IsNothing(planInfo) = False Then
                 planDates = planInfo.PlanDates(planInfo.PlanType)
