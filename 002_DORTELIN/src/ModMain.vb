@@ -155,6 +155,10 @@ Public Module ModMain
 
         '初始化配置对象
         Call InitConfig()
+        If G_Config Is Nothing Then
+            MessageBox.Show("Initialization configuration failed!")
+            End
+        End If
 
         '升级脚本的检测
         Dim isNeedReDoConfig = False
@@ -167,7 +171,7 @@ Public Module ModMain
                     ' "00000012" > "00000009" holds, but "9" > "12" holds too. LastUpgrade
                     ' advances inside the loop, so a file with a lower prefix enumerated after a
                     ' higher one is skipped. A script that throws leaves LastUpgrade unchanged,
-                    ' but a later successful script moves past it.
+                    ' and the remaining scripts wait until it succeeds on a later start.
                     If Mid(fi.Name, 1, 8) > G_Config.LastUpgrade Then
                         WriteLog("Execute script " & filepath)
                         sql = My.Computer.FileSystem.ReadAllText(filepath, Encoding.UTF8)
@@ -178,6 +182,7 @@ Public Module ModMain
                     End If
                 Catch ex As Exception
                     WriteLog(System.Reflection.MethodBase.GetCurrentMethod().Name & " Exception:" & ex.Message)
+                    Exit For
                 End Try
             Next
         End If
@@ -336,6 +341,7 @@ Public Module ModMain
                     ' before widening to ULong.
                     SetRecordFileSize(100 * 1024 * 1024)
                 End If
+                Marshal.FreeHGlobal(sdkLocalCfgPtr)
                 Return 1 '成功
             Else
                 MessageBox.Show("NET_DVR_Init error!")
@@ -373,6 +379,7 @@ Public Module ModMain
             Marshal.StructureToPtr(sdkLocalCfg, sdkLocalCfgPtr, False)
             result = ClsHCNetSDK.NET_DVR_SetSDKLocalCfg(17, sdkLocalCfgPtr)
         End If
+        Marshal.FreeHGlobal(sdkLocalCfgPtr)
         Return result
     End Function
 
@@ -519,6 +526,7 @@ Public Module ModMain
         ' process.
         output = cmd.StandardOutput.ReadToEnd()
         cmd.WaitForExit()
+        cmd.Dispose()
 
         Dim parts As String() = Split(output, vbCrLf)
         For Each part In parts
@@ -559,8 +567,8 @@ Public Module ModMain
 
     ''' <summary>
     ''' Returns True only when no npf service is found. After issuing a stop or delete it calls
-    ''' itself again: a stop leads to a delete, and a delete leads to -1. That recursion ends only
-    ''' when the query returns -1, and the outer call then returns False.
+    ''' itself again: a stop leads to a delete, and a delete leads to -1. That recursion ends when
+    ''' the query returns -1 or the state no longer changes, and the outer call then returns False.
     ''' </summary>
     Public Function StopDeleteNPF() As Boolean
         Dim cmd As New System.Diagnostics.Process
@@ -592,7 +600,9 @@ Public Module ModMain
             output = cmd.StandardOutput.ReadToEnd()
 
             cmd.WaitForExit()
-            StopDeleteNPF()
+            If QueryNPFState() <> state Then
+                StopDeleteNPF()
+            End If
             Return False
         End If
     End Function
