@@ -13,7 +13,7 @@ Module ModSys
     ''' Returns "" on cancel, which cannot be told apart from an empty entry.
     ''' </summary>
     Public Function SysInputBox(prompt As String, Optional title As String = "", Optional defaultResponse As String = "", Optional xPos As Integer = -1, Optional yPos As Integer = -1, Optional inputFormat As TextFormatEnum = TextFormatEnum.Normal) As String
-        Dim frm As New FrmInputBox()
+        Using frm As New FrmInputBox()
         frm.Init(prompt, title, defaultResponse, xPos, yPos)
         frm.InputFormat = inputFormat
         frm.SetLang(G_LangWK)
@@ -23,6 +23,7 @@ Module ModSys
         Else
             Return ""
         End If
+        End Using
     End Function
 
     ''' <summary>
@@ -30,11 +31,12 @@ Module ModSys
     ''' modal and blocks the caller.
     ''' </summary>
     Public Function SysMsgBox(prompt As String, Optional Buttons As FrmMsgBox.SysMsgBoxStyle = 0, Optional title As String = "") As FrmMsgBox.SysMsgBoxResult
-        Dim frm As New FrmMsgBox()
+        Using frm As New FrmMsgBox()
         frm.Init(prompt, Buttons, title)
         frm.SetLang(G_LangWK)
         frm.ShowDialog()
         Return frm.MsgBoxResult
+        End Using
     End Function
 
 End Module
