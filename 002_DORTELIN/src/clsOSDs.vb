@@ -41,6 +41,7 @@ Public Class ClsOSDs
             Dim osdlist As Collection(Of ClsOSD.OSDStructure) = New Collection(Of ClsOSD.OSDStructure)
 
             For Each osdRow As DataRow In m_OSDsDT.Rows
+                If osdRow.RowState = DataRowState.Deleted Then Continue For
                 ' A null value in any of these columns makes the conversion throw.
                 Dim deviceId As Integer = osdRow(OSDDataColumnsEnum.device_id.ToString)
                 Dim osdToken As String = osdRow(OSDDataColumnsEnum.osd_token.ToString)
@@ -84,6 +85,7 @@ Public Class ClsOSDs
                 osd.TextString.BackgroundColor.Z = Convert.ToDouble(osdTxtBGColorZ)
 
                 osd.TextString.PlainText = osdTxtPlainTxt
+                osd.TextString.Extension.ChannelName = IIf(osdTxtExChannel, True, False)
                 osdlist.Add(osd)
             Next
 
@@ -141,6 +143,7 @@ Public Class ClsOSDs
                 osd.TextString.BackgroundColor.Z = Convert.ToDouble(osdTxtBGColorZ)
 
                 osd.TextString.PlainText = osdTxtPlainTxt
+                osd.TextString.Extension.ChannelName = IIf(osdTxtExChannel, True, False)
                 osdlist.Add(osd)
             Next
 
@@ -332,8 +335,7 @@ Public Class ClsOSDs
     Public Function BackupOSDs(ByVal backDir As String) As Boolean
         Dim strJson As String = ModDBLib.DataTableToJson(m_OSDsDT.TableName, m_OSDsDT)
         ' E.g. backDir "D:\backup" writes "D:\backup\dt_osds.json".
-        WriteToFile(backDir & "\" & m_OSDsDT.TableName & ".json", strJson)
-        Return True
+        Return WriteToFile(backDir & "\" & m_OSDsDT.TableName & ".json", strJson)
     End Function
 
     ''' <summary>
@@ -346,10 +348,13 @@ Public Class ClsOSDs
             ' The table is emptied first, so the restored rows replace the old ones rather than
             ' adding to them.
             G_DBWorker.TruncateTable(m_OSDsDT.TableName)
-            G_DBWorker.InsertTable(targetDT)
-            ' The in-memory table is replaced only after both database calls have returned without
-            ' throwing; on an exception it is left as it was.
-            m_OSDsDT = targetDT
+            If Not G_DBWorker.InsertTable(targetDT) Then
+                G_DBWorker.InsertTable(m_OSDsDT)
+                Return False
+            End If
+            ' The in-memory table is reloaded only after both database calls have succeeded; otherwise
+            ' it is left as it was.
+            LoadOSDs()
             Return True
         Catch exp As System.Exception
             Return False
