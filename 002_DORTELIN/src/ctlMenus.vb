@@ -358,7 +358,7 @@ Public Class ctlMenus
         BtnMonitorPoints.Text = G_LangWK.GetUnit("controls").GetUnit("ctlmenus").GetUnit("BtnMonitorPoints").GetText
         BtnPTZ.Text = G_LangWK.GetUnit("controls").GetUnit("ctlmenus").GetUnit("BtnPTZ").GetText
         BtnPlayBack.Text = G_LangWK.GetUnit("controls").GetUnit("ctlmenus").GetUnit("BtnPlayBack").GetText
-        BtnPlayBack.Text = G_LangWK.GetUnit("controls").GetUnit("ctlmenus").GetUnit("BtnPlayBack").GetText
+        BtnImageTool.Text = G_LangWK.GetUnit("controls").GetUnit("ctlmenus").GetUnit("BtnImageTool").GetText
         BtnPicColor.Text = G_LangWK.GetUnit("controls").GetUnit("ctlmenus").GetUnit("BtnPicColor").GetText
         BtnDeviceConfig.Text = G_LangWK.GetUnit("controls").GetUnit("ctlmenus").GetUnit("BtnDeviceConfig").GetText
         BtnSystem.Text = G_LangWK.GetUnit("controls").GetUnit("ctlmenus").GetUnit("BtnSystem").GetText
