@@ -47,7 +47,12 @@ Public Class ctlSADPDeviceInfo
         enc.GetBytes(Trim(CTxtIP.Text)).CopyTo(arr, 0)
         devNetParam.szIPv4Address = arr
 
-        devNetParam.wPort = CTxtPort.Text
+        Dim portValue As UShort
+        If Not UShort.TryParse(Trim(CTxtPort.Text), portValue) Then
+            MsgBox("Invalid port.", MsgBoxStyle.Information, G_MSG_TITLE)
+            Return
+        End If
+        devNetParam.wPort = portValue
 
         ReDim arr(15)
         For i As Integer = 0 To 15
