@@ -90,10 +90,11 @@ Public Class ClsDBWorker
         ' Every error is swallowed and returns -1. Callers must check for -1 because no exception
         ' reaches them.
         Try
-            Dim m_Cmd = m_CN.CreateCommand()
+            Using m_Cmd = m_CN.CreateCommand()
 
-            m_Cmd.CommandText = cmdText
-            Return m_Cmd.ExecuteNonQuery()
+                m_Cmd.CommandText = cmdText
+                Return m_Cmd.ExecuteNonQuery()
+            End Using
 
         Catch ex As DbException
             Return -1
@@ -111,18 +112,19 @@ Public Class ClsDBWorker
     ''' <remarks></remarks>
     Private Function ExecuteNonQuery(ByVal cmdText As String, ByVal values As List(Of Object)) As Integer
         Try
-            Dim m_Cmd = m_CN.CreateCommand()
+            Using m_Cmd = m_CN.CreateCommand()
 
-            m_Cmd.CommandText = cmdText
-            For Each value As Object In values
-                Dim m_Param = m_Cmd.CreateParameter()
-                ' Names follow the parameter count, so the nth value becomes @p(n-1). Placeholders
-                ' in cmdText must be numbered in the same order as values.
-                m_Param.ParameterName = "@p" & m_Cmd.Parameters.Count
-                m_Param.Value = value
-                m_Cmd.Parameters.Add(m_Param)
-            Next
-            Return m_Cmd.ExecuteNonQuery()
+                m_Cmd.CommandText = cmdText
+                For Each value As Object In values
+                    Dim m_Param = m_Cmd.CreateParameter()
+                    ' Names follow the parameter count, so the nth value becomes @p(n-1). Placeholders
+                    ' in cmdText must be numbered in the same order as values.
+                    m_Param.ParameterName = "@p" & m_Cmd.Parameters.Count
+                    m_Param.Value = value
+                    m_Cmd.Parameters.Add(m_Param)
+                Next
+                Return m_Cmd.ExecuteNonQuery()
+            End Using
 
         Catch ex As DbException
             Return -1
@@ -159,9 +161,10 @@ Public Class ClsDBWorker
                 ' "create table T (A INT,B TIME)".
                 m_SQL = m_SQL.Substring(0, m_SQL.Length - 1) & ")"
 
-                ' The result of ExecuteNonQuery is not checked, so a failed statement still
-                ' returns True.
-                ExecuteNonQuery(m_SQL)
+                ' A failed statement returns False.
+                If ExecuteNonQuery(m_SQL) = -1 Then
+                    Return False
+                End If
             End If
 
             Return True
@@ -182,9 +185,12 @@ Public Class ClsDBWorker
         m_Trans = m_CN.BeginTransaction()
         Try
             ' Every row is inserted whatever its RowState. InsertRow reports failure as False, not
-            ' as an exception, so that alone does not roll back.
+            ' as an exception, so a False result rolls back here.
             For Each dr As DataRow In dt.Rows
-                InsertRow(dr)
+                If Not InsertRow(dr) Then
+                    m_Trans.Rollback()
+                    Return False
+                End If
             Next dr
 
             m_Trans.Commit()
@@ -210,14 +216,19 @@ Public Class ClsDBWorker
         Try
             For Each dr As DataRow In dt.Rows
                 ' Unchanged and Detached rows are skipped.
+                Dim m_OK As Boolean = True
                 Select Case dr.RowState
                     Case DataRowState.Added
-                        InsertRow(dr)
+                        m_OK = InsertRow(dr)
                     Case DataRowState.Modified
-                        UpdateRow(dr)
+                        m_OK = UpdateRow(dr)
                     Case DataRowState.Deleted
-                        DeleteRow(dr)
+                        m_OK = DeleteRow(dr)
                 End Select
+                If Not m_OK Then
+                    m_Trans.Rollback()
+                    Return False
+                End If
             Next dr
 
             m_Trans.Commit()
@@ -278,7 +289,9 @@ Public Class ClsDBWorker
             m_SQL = m_SQL.Substring(0, m_SQL.Length - 1) & ") values ("
             m_SQL = m_SQL & m_SQL_values.Substring(0, m_SQL_values.Length - 1) & ")"
 
-            ExecuteNonQuery(m_SQL, m_Values)
+            If ExecuteNonQuery(m_SQL, m_Values) = -1 Then
+                Return False
+            End If
 
             Return True
         Catch ex As Exception
@@ -318,7 +331,7 @@ Public Class ClsDBWorker
                         Case GetType(String)
                             m_SQLWhere = m_SQLWhere & " and " & col.ColumnName & "=@p" & m_Values.Count
                             m_Values.Add(row(col.ColumnName).ToString())
-                            If Not olddr(col.ColumnName) = row(col.ColumnName) Then
+                            If Not Object.Equals(olddr(col.ColumnName), row(col.ColumnName)) Then
                                 isFirst = True
                                 m_SQL = m_SQL & col.ColumnName & "=@p" & m_Values.Count & ","
                                 m_Values.Add(olddr(col.ColumnName).ToString())
@@ -329,7 +342,7 @@ Public Class ClsDBWorker
                         Case Else
                             m_SQLWhere = m_SQLWhere & " and " & col.ColumnName & "=@p" & m_Values.Count
                             m_Values.Add(row(col.ColumnName))
-                            If Not olddr(col.ColumnName) = row(col.ColumnName) Then
+                            If Not Object.Equals(olddr(col.ColumnName), row(col.ColumnName)) Then
                                 isFirst = True
                                 m_SQL = m_SQL & col.ColumnName & "=@p" & m_Values.Count & ","
                                 m_Values.Add(olddr(col.ColumnName))
@@ -339,14 +352,14 @@ Public Class ClsDBWorker
                 Else
                     Select Case col.DataType
                         Case GetType(String)
-                            If Not olddr(col.ColumnName) = row(col.ColumnName) Then
+                            If Not Object.Equals(olddr(col.ColumnName), row(col.ColumnName)) Then
                                 isFirst = True
                                 m_SQL = m_SQL & col.ColumnName & "=@p" & m_Values.Count & ","
                                 m_Values.Add(olddr(col.ColumnName).ToString())
                                 row(col.ColumnName) = olddr(col.ColumnName)
                             End If
                         Case Else
-                            If Not olddr(col.ColumnName) = row(col.ColumnName) Then
+                            If Not Object.Equals(olddr(col.ColumnName), row(col.ColumnName)) Then
                                 isFirst = True
                                 m_SQL = m_SQL & col.ColumnName & "=@p" & m_Values.Count & ","
                                 m_Values.Add(olddr(col.ColumnName))
@@ -360,7 +373,9 @@ Public Class ClsDBWorker
             If isFirst Then
                 m_SQL = m_SQL.Substring(0, m_SQL.Length - 1) & " where "
                 m_SQL = m_SQL & m_SQLWhere
-                ExecuteNonQuery(m_SQL, m_Values)
+                If ExecuteNonQuery(m_SQL, m_Values) = -1 Then
+                    Return False
+                End If
             End If
 
             Return True
@@ -397,7 +412,9 @@ Public Class ClsDBWorker
             Next
             m_SQL = m_SQL & m_SQLWhere
 
-            ExecuteNonQuery(m_SQL, m_Values)
+            If ExecuteNonQuery(m_SQL, m_Values) = -1 Then
+                Return False
+            End If
 
             Return True
         Catch ex As Exception
@@ -418,12 +435,15 @@ Public Class ClsDBWorker
             Dim cmd As DbCommand
 
             adp = m_Factory.CreateDataAdapter
-            cmd = m_CN.CreateCommand
-            cmd.CommandText = cmdText
-            adp.SelectCommand = cmd
-            ' Each result set of cmdText becomes one table in the DataSet.
-            adp.Fill(ds)
-            adp.Dispose()
+            Using adp
+                cmd = m_CN.CreateCommand
+                Using cmd
+                    cmd.CommandText = cmdText
+                    adp.SelectCommand = cmd
+                    ' Each result set of cmdText becomes one table in the DataSet.
+                    adp.Fill(ds)
+                End Using
+            End Using
 
             Return ds
         Catch ex As DbException
