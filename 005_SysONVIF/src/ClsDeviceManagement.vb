@@ -345,7 +345,7 @@ Public Class ClsDeviceManagement
 
         m_Http.Connect(m_SeriveAddress)
 
-        m_Http.SetONVIFHeader("""http://www.onvif.org/ver10/device/wsdl/GetDeviceInformationResponse""")
+        m_Http.SetONVIFHeader("""http://www.onvif.org/ver10/device/wsdl/GetDeviceInformation""")
 
         m_Http.Write(bytContents)
 
