@@ -126,7 +126,7 @@ Public Class ClsNetwork
         ' Connect and Write sit outside the Try, so a connection or send failure reaches the
         ' caller as an exception. Only reading and parsing failures are absorbed below.
         m_Http.Connect(m_SeriveAddress)
-        m_Http.SetONVIFHeader("""http://www.onvif.org/ver10/device/wsdl/GetDeviceInformationResponse""")
+        m_Http.SetONVIFHeader("""http://www.onvif.org/ver10/device/wsdl/GetDNS""")
         m_Http.Write(request)
 
         ' Any exception from Read, LoadXml or the walk below ends parsing quietly. Fields already
@@ -215,7 +215,7 @@ Public Class ClsNetwork
 
         request = SysUtility.clsUtility.StrToBase64Bytes(reqText)
         m_Http.Connect(m_SeriveAddress)
-        m_Http.SetONVIFHeader("""http://www.onvif.org/ver10/device/wsdl/GetDeviceInformationResponse""")
+        m_Http.SetONVIFHeader("""http://www.onvif.org/ver10/device/wsdl/GetHostname""")
         m_Http.Write(request)
 
         Try
@@ -288,7 +288,7 @@ Public Class ClsNetwork
 
         request = SysUtility.clsUtility.StrToBase64Bytes(reqText)
         m_Http.Connect(m_SeriveAddress)
-        m_Http.SetONVIFHeader("""http://www.onvif.org/ver10/device/wsdl/GetDeviceInformationResponse""")
+        m_Http.SetONVIFHeader("""http://www.onvif.org/ver10/device/wsdl/GetNetworkDefaultGateway""")
         m_Http.Write(request)
 
         Try
@@ -351,7 +351,7 @@ Public Class ClsNetwork
 
         request = SysUtility.clsUtility.StrToBase64Bytes(reqText)
         m_Http.Connect(m_SeriveAddress)
-        m_Http.SetONVIFHeader("""http://www.onvif.org/ver10/device/wsdl/GetDeviceInformationResponse""")
+        m_Http.SetONVIFHeader("""http://www.onvif.org/ver10/device/wsdl/GetNetworkInterfaces""")
         m_Http.Write(request)
 
         Try
@@ -586,7 +586,7 @@ Public Class ClsNetwork
 
         request = SysUtility.clsUtility.StrToBase64Bytes(reqText)
         m_Http.Connect(m_SeriveAddress)
-        m_Http.SetONVIFHeader("""http://www.onvif.org/ver10/device/wsdl/GetDeviceInformationResponse""")
+        m_Http.SetONVIFHeader("""http://www.onvif.org/ver10/device/wsdl/GetNetworkProtocols""")
         m_Http.Write(request)
 
         Try
@@ -628,9 +628,8 @@ Public Class ClsNetwork
                                             Next
 
                                             ' A protocol element with no Name leaves protocol.Name
-                                            ' as Nothing. ContainsKey then throws, and the
-                                            ' protocols after it in the response are not added.
-                                            If m_NetworkProtocols.ContainsKey(protocol.Name) = False Then
+                                            ' as Nothing, and it is stored under the empty key.
+                                            If m_NetworkProtocols.ContainsKey(UCase(protocol.Name)) = False Then
                                                 Call m_NetworkProtocols.Add(UCase(protocol.Name), protocol)
                                             End If
                                         End If
