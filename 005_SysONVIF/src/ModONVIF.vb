@@ -89,7 +89,7 @@ Module ModONVIF
             Dim randomBytes(3) As Byte
             For i As Integer = 0 To length - 1
                 rand.GetBytes(randomBytes)
-                ret.Append(validChars(CInt(BitConverter.ToUInt32(randomBytes, 0) Mod CUInt(validChars.Length - 1))))
+                ret.Append(validChars(CInt(BitConverter.ToUInt32(randomBytes, 0) Mod CUInt(validChars.Length))))
             Next
         End Using
         Return Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(ret.ToString))
