@@ -21,5 +21,7 @@ Public Class ClsTabControlEx
         Dim f As Font = Me.Font
         Dim b As New SolidBrush(Color.Black)
         g.DrawString((TryCast(sender, TabControl)).TabPages(e.Index).Text, f, b, tabTextArea, sf)
+        b.Dispose()
+        sf.Dispose()
     End Sub
 End Class
