@@ -23,13 +23,16 @@ Public Class CtlCheckBox
         SetSize()
     End Sub
 
+    Private m_IsReadOnly As Boolean
+
     ''' <summary> 是否只读 </summary>
     Public Property IsReadOnly As Boolean
         Get
-            ' No flag is stored: read-only is whatever Lbl.Visible is, and hiding Txt shows Lbl.
-            Return Lbl.Visible
+            ' The read-only setting is kept in its own flag, independent of control visibility.
+            Return m_IsReadOnly
         End Get
         Set(ByVal value As Boolean)
+            m_IsReadOnly = value
             Lbl.Visible = value
             Txt.Visible = Not value
             CCbo.Visible = Not value
@@ -150,8 +153,8 @@ Public Class CtlCheckBox
     End Sub
 
     Private Sub TxtCheckBox_VisibleChanged(sender As Object, e As EventArgs) Handles Txt.VisibleChanged
-        ' The read-only label appears whenever the text box is hidden.
-        Lbl.Visible = Not Txt.Visible
+        ' The read-only label follows the read-only setting.
+        Lbl.Visible = m_IsReadOnly
     End Sub
     Private Sub Txt_TextChanged(sender As Object, e As EventArgs) Handles Txt.TextChanged
         ' Detach the label handler while copying, so the label and the text box do not keep
