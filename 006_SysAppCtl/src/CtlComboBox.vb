@@ -117,7 +117,7 @@ Public Class CtlComboBox
         Dim li As ListItem
         For i As Integer = 0 To Cbo.Items.Count - 1
             li = TryCast(Cbo.Items(i), ListItem)
-            If li.Value = value Then
+            If li IsNot Nothing AndAlso li.Value = value Then
                 li.Text = text
                 Cbo.Items(i) = li
                 Exit For
