@@ -50,7 +50,7 @@ Public Class CtlDateTimeBox
             Me.DateTimePicker2.Top = 0
             Me.DateTimePicker2.Left = Me.DateTimePicker1.Left + Me.DateTimePicker1.Width
             Me.DateTimePicker2.Width = CInt(CDbl(Me.DateTimePicker1.Width) / 0.55 * 0.45)
-            Me.DateTimePicker2.Visible = True
+            Me.DateTimePicker2.Visible = Not Me.IsReadOnly
         ElseIf Me.DateTimeStyle = DateTimeStyleEnum.DateOnly Then
             DateTimePicker2.Visible = False
         ElseIf Me.DateTimeStyle = DateTimeStyleEnum.TimeOnly Then
@@ -58,7 +58,7 @@ Public Class CtlDateTimeBox
             DateTimePicker2.Top = 0
             DateTimePicker2.Left = DateTimePicker1.Left
             DateTimePicker2.Width = DateTimePicker1.Width
-            DateTimePicker2.Visible = True
+            DateTimePicker2.Visible = Not Me.IsReadOnly
             DateTimePicker1.Visible = False
         End If
 
@@ -205,8 +205,8 @@ Public Class CtlDateTimeBox
     Private Sub DateTimePicker1_SizeChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DateTimePicker1.SizeChanged
         Me.TextBox1.Left = Me.DateTimePicker1.Left
         Me.TextBox1.Top = Me.DateTimePicker1.Top
-        ' Spans both pickers, matching the date-plus-time layout.
-        Me.TextBox1.Width = Me.DateTimePicker1.Width + Me.DateTimePicker2.Width
+        ' Spans the whole picker area between the captions.
+        Me.TextBox1.Width = Me.Width - Me.LblCaptionL.Width - Me.LblCaptionR.Width
         Me.TextBox1.Height = Me.DateTimePicker1.Height
     End Sub
 
