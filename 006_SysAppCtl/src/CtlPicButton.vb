@@ -251,6 +251,7 @@ Public Class CtlPicButton
         ' Once MouseLeave has cleared the flag, the timer stops and the normal image returns.
         If Not m_IsShowBigPicture Then
             TmrIsShowBigPicture.Enabled = False
+            m_IsClicked = False
             PictureBox2.Visible() = True
             PictureBox2.BringToFront()
             PictureBox1.Visible() = False
