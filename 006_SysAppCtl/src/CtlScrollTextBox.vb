@@ -52,7 +52,7 @@ Public Class CtlScrollTextBox
             End If
             ' The text is also rewritten when m_Value is unchanged but the box holds non-numeric
             ' or different text. This is how CTxtValue_TextChanged reverts bad input.
-            If Me.m_Value <> Value OrElse Not IsNumeric(CTxtValue.Text) OrElse CInt(CTxtValue.Text) <> Value Then
+            If Me.m_Value <> Value OrElse Not IsNumeric(CTxtValue.Text) OrElse Math.Round(CDbl(CTxtValue.Text)) <> Value Then
                 m_Value = Value
                 CTxtValue.Text = Value
                 CTxtValue.SelectionStart = Me.CTxtValue.Text.Length
@@ -223,7 +223,7 @@ Public Class CtlScrollTextBox
 #End Region
 #Region "CTxtValue_"
     Private Sub CTxtValue_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CTxtValue.TextChanged
-        If IsNumeric(CTxtValue.Text) Then
+        If IsNumeric(CTxtValue.Text) AndAlso CDbl(CTxtValue.Text) >= Integer.MinValue AndAlso CDbl(CTxtValue.Text) <= Integer.MaxValue Then
             Value = CInt(CTxtValue.Text)
         Else
             If CTxtValue.Tag IsNot Nothing AndAlso IsNumeric(CTxtValue.Tag) Then
