@@ -334,16 +334,16 @@ Public Class CtlTextBox
 
                 Case Is = 45  'Minus sign 
                     ' A minus is refused unless the caret is at the start. It is also refused if
-                    ' the text already holds a "-" after the first character.
-                    If Txt.Text.IndexOf(e.KeyChar) > 0 OrElse Txt.SelectionStart > 0 Then
+                    ' the text outside the selection already holds a "-".
+                    If Txt.Text.Remove(Txt.SelectionStart, Txt.SelectionLength).IndexOf(e.KeyChar) >= 0 OrElse Txt.SelectionStart > 0 Then
                         ' Setting KeyChar to Nothing (character 0) swallows the key.
                         e.KeyChar = Nothing
                     End If
 
                 Case Is = 46  '. sign 
-                    ' A second point is refused only if the text already has one after the first
-                    ' character.
-                    If Txt.Text.IndexOf(e.KeyChar) > 0 Then
+                    ' A second point is refused only if the text outside the selection already
+                    ' has one.
+                    If Txt.Text.Remove(Txt.SelectionStart, Txt.SelectionLength).IndexOf(e.KeyChar) >= 0 Then
                         e.KeyChar = Nothing
                     End If
                 ' Keys.D0 to D9 share the codes of the characters "0" to "9", so digits pass
