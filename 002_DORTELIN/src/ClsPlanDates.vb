@@ -277,19 +277,20 @@ Public Class ClsPlanDates
     Public Function BackupPlanDates(backDir As String) As Boolean
         Dim val As String = SysDBLib.ModDBLib.DataTableToJson(m_PlanDatesDT.TableName, m_PlanDatesDT)
         ' The file name comes from the table name, for example backDir\dt_plan_dates.json.
-        SysUtility.modUtility.WriteToFile(backDir & "\" & m_PlanDatesDT.TableName & ".json", val)
-
-        Return True
+        Return SysUtility.modUtility.WriteToFile(backDir & "\" & m_PlanDatesDT.TableName & ".json", val)
     End Function
 
     Public Function RestorePlanDates(backFile As String) As Boolean
         Try
             Dim dt As DataTable = SysDBLib.ModDBLib.JsonToDataTable(SysUtility.modUtility.ReadFromFile(backFile))
             G_DBWorker.TruncateTable(m_PlanDatesDT.TableName)
-            G_DBWorker.InsertTable(dt)
-            ' The table in memory is replaced only after both database calls succeed. Otherwise it
+            If Not G_DBWorker.InsertTable(dt) Then
+                G_DBWorker.InsertTable(m_PlanDatesDT)
+                Return False
+            End If
+            ' The table in memory is reloaded only after both database calls succeed. Otherwise it
             ' keeps its old contents.
-            m_PlanDatesDT = dt
+            LoadPlans()
 
             Return True
         Catch ex As Exception

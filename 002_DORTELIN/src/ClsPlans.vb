@@ -299,18 +299,20 @@ Public Class ClsPlans
     Public Function BackupPlans(backDir As String) As Boolean
         Dim strjson As String = SysDBLib.ModDBLib.DataTableToJson(m_PlansDT.TableName, m_PlansDT)
         ' Writes <backDir>\dt_plans.json. Plan dates are not included.
-        SysUtility.modUtility.WriteToFile(backDir & "\" & m_PlansDT.TableName & ".json", strjson)
-        Return True
+        Return SysUtility.modUtility.WriteToFile(backDir & "\" & m_PlansDT.TableName & ".json", strjson)
     End Function
 
     Public Function RestorePlans(backFile As String) As Boolean
         Try
             Dim dt As DataTable = SysDBLib.ModDBLib.JsonToDataTable(SysUtility.modUtility.ReadFromFile(backFile))
-            ' The table is truncated before the insert. If InsertTable then fails, the database
-            ' table stays empty while the cache keeps the old rows.
+            ' The table is truncated before the insert. If InsertTable then fails, the cached rows
+            ' are put back.
             G_DBWorker.TruncateTable(m_PlansDT.TableName)
-            G_DBWorker.InsertTable(dt)
-            m_PlansDT = dt
+            If Not G_DBWorker.InsertTable(dt) Then
+                G_DBWorker.InsertTable(m_PlansDT)
+                Return False
+            End If
+            LoadPlans()
             Return True
         Catch ex As Exception
             Return False
