@@ -61,7 +61,11 @@ Public Class CtlImageTool
         openFileDialog.Multiselect = True
         openFileDialog.RestoreDirectory = True
         If openFileDialog.ShowDialog(Me) = DialogResult.OK Then
-            OpenFiles(openFileDialog.FileNames)
+            Try
+                OpenFiles(openFileDialog.FileNames)
+            Catch ex As Exception
+                MessageBox.Show(Me, ex.Message, BtnOpen.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End If
     End Sub
 
