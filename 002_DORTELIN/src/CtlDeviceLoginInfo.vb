@@ -91,8 +91,8 @@ Public Class CtlDeviceLoginInfo
         '错误信息
         Dim errmsg As String = ""
 
-        Dim measAsa As New ClsDBDevices.DBDeviceInfo
-        With measAsa
+        Dim devInfo As New ClsDBDevices.DBDeviceInfo
+        With devInfo
             ' The port text was parsed into portValue above.
             ' Empty or non-numeric text is rejected there.
             .LoginID = HCLoginDevice(CTxtIP.Text.Trim,
@@ -104,23 +104,23 @@ Public Class CtlDeviceLoginInfo
                                      )
         End With
 
-        If measAsa.LoginID >= 0 Then
+        If devInfo.LoginID >= 0 Then
             If rightValid < 0 Then
                 ' The login only tests the details. The session is closed at once and the reported
                 ' record carries LoginID -1, so the host has to log in again itself.
-                ClsHCNetSDK.NET_DVR_Logout_V30(measAsa.LoginID)
+                ClsHCNetSDK.NET_DVR_Logout_V30(devInfo.LoginID)
 
-                measAsa.DeviceName = CTxtDevName.Text
-                measAsa.DevicePort = portValue
-                measAsa.DeviceIP = CTxtIP.Text.Trim
-                measAsa.UserName = CTxtUsername.Text
-                measAsa.Password = CTxtPassword.Text
-                measAsa.LoginID = -1
+                devInfo.DeviceName = CTxtDevName.Text
+                devInfo.DevicePort = portValue
+                devInfo.DeviceIP = CTxtIP.Text.Trim
+                devInfo.UserName = CTxtUsername.Text
+                devInfo.Password = CTxtPassword.Text
+                devInfo.LoginID = -1
 
                 If Me.Action = ActionEnum.AddNew Then
-                    RaiseEvent DeviceAdded(measAsa)
+                    RaiseEvent DeviceAdded(devInfo)
                 ElseIf Me.Action = ActionEnum.Modify Then
-                    RaiseEvent DeviceModify(measAsa)
+                    RaiseEvent DeviceModify(devInfo)
                 End If
             End If
         Else
