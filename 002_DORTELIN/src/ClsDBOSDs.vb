@@ -187,7 +187,7 @@ Public Class ClsDBOSDs
                 Dim drRow As DataRow = drList(0)
 
                 Dim rowDeviceID As Integer = drRow(OSDDataColumnsEnum.device_id.ToString)
-                Dim clOSD As String = DBStr2Disp(drRow(OSDDataColumnsEnum.osd_token.ToString))
+                Dim rowOSDToken As String = DBStr2Disp(drRow(OSDDataColumnsEnum.osd_token.ToString))
                 Dim osdType As String = DBStr2Disp(drRow(OSDDataColumnsEnum.osd_type.ToString))
                 Dim osdPosType As String = DBStr2Disp(drRow(OSDDataColumnsEnum.osd_pos_type.ToString))
                 Dim osdPosX As Decimal = drRow(OSDDataColumnsEnum.osd_pos_x.ToString)
@@ -206,28 +206,28 @@ Public Class ClsDBOSDs
                 Dim osdTxtExChannel As Integer = drRow(OSDDataColumnsEnum.osd_txt_ex_channel.ToString)
                 Dim osdImgPath As String = DBStr2Disp(drRow(OSDDataColumnsEnum.osd_img_path.ToString))
 
-                Dim clOSD1 As New MediaConf.ClsOSD.OSDStructure
+                Dim clOSD As New MediaConf.ClsOSD.OSDStructure
 
-                clOSD1.Token = clOSD
-                clOSD1.Type = osdType
-                clOSD1.Position.Type = osdPosType
-                clOSD1.Position.Pos.x = osdPosX
-                clOSD1.Position.Pos.y = osdPosY
-                clOSD1.TextString.Type = osdTxtType
-                clOSD1.TextString.DateFormat = osdTxtDateFmt
-                clOSD1.TextString.TimeFormat = osdTxtTimeFmt
-                clOSD1.TextString.FontSize = osdTxtFontSize
-                clOSD1.TextString.FontColor.X = osdTxtFcolorX
-                clOSD1.TextString.FontColor.Y = osdTxtFcolorY
-                clOSD1.TextString.FontColor.Z = osdTxtFcolorZ
-                clOSD1.TextString.BackgroundColor.X = osdTxtBcolorX
-                clOSD1.TextString.BackgroundColor.Y = osdTxtBcolorY
-                clOSD1.TextString.BackgroundColor.Z = osdTxtBcolorZ
-                clOSD1.TextString.PlainText = osdTxtPlain
+                clOSD.Token = rowOSDToken
+                clOSD.Type = osdType
+                clOSD.Position.Type = osdPosType
+                clOSD.Position.Pos.x = osdPosX
+                clOSD.Position.Pos.y = osdPosY
+                clOSD.TextString.Type = osdTxtType
+                clOSD.TextString.DateFormat = osdTxtDateFmt
+                clOSD.TextString.TimeFormat = osdTxtTimeFmt
+                clOSD.TextString.FontSize = osdTxtFontSize
+                clOSD.TextString.FontColor.X = osdTxtFcolorX
+                clOSD.TextString.FontColor.Y = osdTxtFcolorY
+                clOSD.TextString.FontColor.Z = osdTxtFcolorZ
+                clOSD.TextString.BackgroundColor.X = osdTxtBcolorX
+                clOSD.TextString.BackgroundColor.Y = osdTxtBcolorY
+                clOSD.TextString.BackgroundColor.Z = osdTxtBcolorZ
+                clOSD.TextString.PlainText = osdTxtPlain
                 ' The flag is stored as an integer, and any non-zero value reads back as True.
-                clOSD1.TextString.Extension.ChannelName = IIf(osdTxtExChannel <> 0, True, False)
+                clOSD.TextString.Extension.ChannelName = IIf(osdTxtExChannel <> 0, True, False)
 
-                Return clOSD1
+                Return clOSD
             Else
                 Return Nothing
             End If
