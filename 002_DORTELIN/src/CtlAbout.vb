@@ -6,19 +6,19 @@ Public Class CtlAbout
     End Sub
 
     Private Sub LblUserManual_MouseEnter(sender As Object, e As EventArgs) Handles LblUserManual.MouseEnter
-        Dim FontUerManual As Font = New Font(LblUserManual.Font.Name, LblUserManual.Font.Size, FontStyle.Bold)
-        LblUserManual.Font = FontUerManual
+        Dim FontUserManual As Font = New Font(LblUserManual.Font.Name, LblUserManual.Font.Size, FontStyle.Bold)
+        LblUserManual.Font = FontUserManual
         If FontUserManualPrev IsNot Nothing Then FontUserManualPrev.Dispose()
-        FontUserManualPrev = FontUerManual
+        FontUserManualPrev = FontUserManual
         LblUserManual.ForeColor = Color.Blue
     End Sub
 
     Private Sub LblUserManual_MouseLeave(sender As Object, e As EventArgs) Handles LblUserManual.MouseLeave
         ' This resets to Black, not to any color the label had before MouseEnter.
-        Dim FontUerManual As Font = New Font(LblUserManual.Font.Name, LblUserManual.Font.Size, FontStyle.Regular)
-        LblUserManual.Font = FontUerManual
+        Dim FontUserManual As Font = New Font(LblUserManual.Font.Name, LblUserManual.Font.Size, FontStyle.Regular)
+        LblUserManual.Font = FontUserManual
         If FontUserManualPrev IsNot Nothing Then FontUserManualPrev.Dispose()
-        FontUserManualPrev = FontUerManual
+        FontUserManualPrev = FontUserManual
         LblUserManual.ForeColor = Color.Black
     End Sub
 
