@@ -59,7 +59,7 @@ Public Class CtlMonitorPoints
     ''' <summary>
     ''' Lets the host report the playback it actually started, so the menu checks follow it.
     ''' </summary>
-    Public Sub SetStreamDealy(streamType As Integer, delayTime As Integer)
+    Public Sub SetStreamDelay(streamType As Integer, delayTime As Integer)
         m_SelectedMonitorStreamType = streamType
         m_SelectedMonitorDelayTime = delayTime
         ApplyStreamDelay(streamType, delayTime)

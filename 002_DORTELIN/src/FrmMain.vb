@@ -437,7 +437,7 @@ Public Class FrmMain
         CtlMenus1.SelectedDevice = devInfo
         CtlMenus1.SelectedMonitorDevice = devInfo
         CtlMenus1.SelectedMonitorPlayHandle = CtlMonitors1.Monitors(index).PlayHandle
-        CtlMenus1.SetStreamDealy(CtlMonitors1.Monitors(index).StreamType, CtlMonitors1.Monitors(index).DelayTime)
+        CtlMenus1.SetStreamDelay(CtlMonitors1.Monitors(index).StreamType, CtlMonitors1.Monitors(index).DelayTime)
 
         '增加连接设备
         SyncLock G_ConnectingDevices
@@ -466,7 +466,7 @@ Public Class FrmMain
         CtlMenus1.SelectedDevice = devInfo
         CtlMenus1.SelectedMonitorDevice = devInfo
         CtlMenus1.SelectedMonitorPlayHandle = CtlMonitors1.Monitors(index).PlayHandle
-        CtlMenus1.SetStreamDealy(CtlMonitors1.Monitors(index).StreamType, CtlMonitors1.Monitors(index).DelayTime)
+        CtlMenus1.SetStreamDelay(CtlMonitors1.Monitors(index).StreamType, CtlMonitors1.Monitors(index).DelayTime)
 
         '更新连接设备
         SyncLock G_ConnectingDevices
@@ -646,7 +646,7 @@ Public Class FrmMain
         CtlMenus1.SelectedDevice = CtlMonitors1.SelectedMonitor.Device
         CtlMenus1.SelectedMonitorDevice = CtlMonitors1.SelectedMonitor.Device
         CtlMenus1.SelectedMonitorPlayHandle = CtlMonitors1.SelectedMonitor.PlayHandle
-        CtlMenus1.SetStreamDealy(CtlMonitors1.SelectedMonitor.StreamType, CtlMonitors1.SelectedMonitor.DelayTime)
+        CtlMenus1.SetStreamDelay(CtlMonitors1.SelectedMonitor.StreamType, CtlMonitors1.SelectedMonitor.DelayTime)
     End Sub
 
     Private Sub CtlConfig1_OKButtonClicked() Handles CtlConfig1.OKButtonClicked

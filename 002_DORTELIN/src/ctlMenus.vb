@@ -112,8 +112,8 @@ Public Class ctlMenus
     ''' The PTZ panel keeps its own copy of the delay, so every change must go through here to keep
     ''' it matching the tree.
     ''' </summary>
-    Public Sub SetStreamDealy(ByVal streamType As Integer, ByVal delayTime As Integer)
-        CtlMonitorPoints1.SetStreamDealy(streamType, delayTime)
+    Public Sub SetStreamDelay(ByVal streamType As Integer, ByVal delayTime As Integer)
+        CtlMonitorPoints1.SetStreamDelay(streamType, delayTime)
         CtlPTZ1.SelectedMonitorDelayTime = delayTime
     End Sub
     ''' <summary>
