@@ -302,9 +302,7 @@ Public Class ClsConfig
         Try
             Dim json As String = SysUtility.modUtility.ReadFromFile(backFile)
             Dim dt As DataTable = SysDBLib.ModDBLib.JsonToDataTable(json)
-            G_DBWorker.TruncateTable(m_ConfigDT.TableName)
-            If Not G_DBWorker.InsertTable(dt) Then
-                G_DBWorker.InsertTable(m_ConfigDT)
+            If Not G_DBWorker.InsertTable(dt, True) Then
                 Return False
             End If
             m_ConfigDT = dt

@@ -74,9 +74,7 @@ Public Class ClsDBConfig
         Try
             Dim backDT As DataTable
             backDT = JsonToDataTable(ReadFromFile(backFile))
-            G_DBWorker.TruncateTable(m_ConfigDT.TableName)
-            If Not G_DBWorker.InsertTable(backDT) Then
-                G_DBWorker.InsertTable(m_ConfigDT)
+            If Not G_DBWorker.InsertTable(backDT, True) Then
                 Return False
             End If
             m_ConfigDT = backDT

@@ -231,9 +231,7 @@ Public Class ClsDBDevices
         Try
             Dim backDT As DataTable
             backDT = JsonToDataTable(ReadFromFile(backFile))
-            G_DBWorker.TruncateTable(m_DevicesDT.TableName)
-            If Not G_DBWorker.InsertTable(backDT) Then
-                G_DBWorker.InsertTable(m_DevicesDT)
+            If Not G_DBWorker.InsertTable(backDT, True) Then
                 Return False
             End If
             LoadDevices()

@@ -335,9 +335,7 @@ Public Class ClsDBOSDs
         Try
             Dim dtFromjson As DataTable = JsonToDataTable(ReadFromFile(backFile))
             dtFromjson.PrimaryKey = New DataColumn() {dtFromjson.Columns(OSDDataColumnsEnum.device_id.ToString), dtFromjson.Columns(OSDDataColumnsEnum.osd_token.ToString)}
-            G_DBWorker.TruncateTable(m_OSDsDT.TableName)
-            If Not G_DBWorker.InsertTable(dtFromjson) Then
-                G_DBWorker.InsertTable(m_OSDsDT)
+            If Not G_DBWorker.InsertTable(dtFromjson, True) Then
                 Return False
             End If
             m_OSDsDT = dtFromjson

@@ -188,9 +188,7 @@ Public Class ClsDBPoints
         Try
             Dim DT As DataTable = SysDBLib.ModDBLib.JsonToDataTable(SysUtility.modUtility.ReadFromFile(backFile))
 
-            G_DBWorker.TruncateTable(m_PointsDT.TableName)
-            If Not G_DBWorker.InsertTable(DT) Then
-                G_DBWorker.InsertTable(m_PointsDT)
+            If Not G_DBWorker.InsertTable(DT, True) Then
                 Return False
             End If
             m_PointsDT = DT

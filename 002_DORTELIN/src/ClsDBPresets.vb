@@ -258,11 +258,8 @@ Public Class ClsDBPresets
             backDT = ModDBLib.JsonToDataTable(strPresets)
             backDT.PrimaryKey = New DataColumn() {backDT.Columns(PresetDataColumnsEnum.preset_id.ToString)}
 
-            'Clear the table
-            G_DBWorker.TruncateTable(m_PresetsDT.TableName)
             'Insert the data
-            If Not G_DBWorker.InsertTable(backDT) Then
-                G_DBWorker.InsertTable(m_PresetsDT)
+            If Not G_DBWorker.InsertTable(backDT, True) Then
                 Return False
             End If
             m_PresetsDT = backDT

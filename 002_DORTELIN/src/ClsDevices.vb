@@ -243,9 +243,7 @@ Public Class ClsDevices
         Try
             Dim vInput As String = ReadFromFile(backFile)
             Dim vDT As DataTable = JsonToDataTable(vInput)
-            G_DBWorker.TruncateTable(m_DevicesDT.TableName)
-            If Not G_DBWorker.InsertTable(vDT) Then
-                G_DBWorker.InsertTable(m_DevicesDT)
+            If Not G_DBWorker.InsertTable(vDT, True) Then
                 Return False
             End If
             LoadDevices()

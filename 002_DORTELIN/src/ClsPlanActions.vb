@@ -346,9 +346,7 @@ Public Class ClsPlanActions
             ' The file is read before the table is truncated, so an unreadable file leaves the
             ' database as it was.
             tb = JsonToDataTable(ReadFromFile(backFile))
-            G_DBWorker.TruncateTable(m_PlanActionsDT.TableName)
-            If Not G_DBWorker.InsertTable(tb) Then
-                G_DBWorker.InsertTable(m_PlanActionsDT)
+            If Not G_DBWorker.InsertTable(tb, True) Then
                 Return False
             End If
             ' The in-memory table is reloaded only after truncate and insert both succeed.

@@ -283,9 +283,7 @@ Public Class ClsPlanDates
     Public Function RestorePlanDates(backFile As String) As Boolean
         Try
             Dim dt As DataTable = SysDBLib.ModDBLib.JsonToDataTable(SysUtility.modUtility.ReadFromFile(backFile))
-            G_DBWorker.TruncateTable(m_PlanDatesDT.TableName)
-            If Not G_DBWorker.InsertTable(dt) Then
-                G_DBWorker.InsertTable(m_PlanDatesDT)
+            If Not G_DBWorker.InsertTable(dt, True) Then
                 Return False
             End If
             ' The table in memory is reloaded only after both database calls succeed. Otherwise it

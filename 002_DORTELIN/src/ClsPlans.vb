@@ -305,11 +305,9 @@ Public Class ClsPlans
     Public Function RestorePlans(backFile As String) As Boolean
         Try
             Dim dt As DataTable = SysDBLib.ModDBLib.JsonToDataTable(SysUtility.modUtility.ReadFromFile(backFile))
-            ' The table is truncated before the insert. If InsertTable then fails, the cached rows
-            ' are put back.
-            G_DBWorker.TruncateTable(m_PlansDT.TableName)
-            If Not G_DBWorker.InsertTable(dt) Then
-                G_DBWorker.InsertTable(m_PlansDT)
+            ' The old rows are deleted in the insert's transaction, so the database keeps them if
+            ' InsertTable fails.
+            If Not G_DBWorker.InsertTable(dt, True) Then
                 Return False
             End If
             LoadPlans()

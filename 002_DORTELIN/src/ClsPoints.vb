@@ -193,9 +193,7 @@ Public Class ClsPoints
         Try
             Dim vInput As String = ReadFromFile(backFile)
             Dim vDT As DataTable = JsonToDataTable(vInput)
-            G_DBWorker.TruncateTable(m_PointsDT.TableName)
-            If Not G_DBWorker.InsertTable(vDT) Then
-                G_DBWorker.InsertTable(m_PointsDT)
+            If Not G_DBWorker.InsertTable(vDT, True) Then
                 Return False
             End If
             LoadPoints()

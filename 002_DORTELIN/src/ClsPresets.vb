@@ -185,9 +185,7 @@ Public Class ClsPresets
         Try
             Dim json As String = SysUtility.modUtility.ReadFromFile(backFile)
             Dim dt As DataTable = SysDBLib.ModDBLib.JsonToDataTable(json)
-            G_DBWorker.TruncateTable(m_PresetsDT.TableName)
-            If Not G_DBWorker.InsertTable(dt) Then
-                G_DBWorker.InsertTable(m_PresetsDT)
+            If Not G_DBWorker.InsertTable(dt, True) Then
                 Return False
             End If
             LoadPresets()

@@ -347,9 +347,7 @@ Public Class ClsOSDs
             Dim targetDT As DataTable = ModDBLib.JsonToDataTable(strJson)
             ' The table is emptied first, so the restored rows replace the old ones rather than
             ' adding to them.
-            G_DBWorker.TruncateTable(m_OSDsDT.TableName)
-            If Not G_DBWorker.InsertTable(targetDT) Then
-                G_DBWorker.InsertTable(m_OSDsDT)
+            If Not G_DBWorker.InsertTable(targetDT, True) Then
                 Return False
             End If
             ' The in-memory table is reloaded only after both database calls have succeeded; otherwise

@@ -177,13 +177,19 @@ Public Class ClsDBWorker
     ''' 新增資料表資料
     ''' </summary>
     ''' <param name="dt"></param>
+    ''' <param name="replaceRows">True deletes the table's rows first, in the same transaction, so
+    ''' a failed insert leaves the old rows in place.</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function InsertTable(ByVal dt As DataTable) As Boolean
+    Public Function InsertTable(ByVal dt As DataTable, Optional ByVal replaceRows As Boolean = False) As Boolean
         Dim m_Trans As DbTransaction
 
         m_Trans = m_CN.BeginTransaction()
         Try
+            If replaceRows AndAlso ExecuteNonQuery("delete from " & dt.TableName) = -1 Then
+                m_Trans.Rollback()
+                Return False
+            End If
             ' Every row is inserted whatever its RowState. InsertRow reports failure as False, not
             ' as an exception, so a False result rolls back here.
             For Each dr As DataRow In dt.Rows
