@@ -109,6 +109,7 @@ Public Class ScreensTests
         ' The image chosen for it is written where the preset buttons load it from.
         Dim key = page.CtlCustomPresets1.PresetImages.Keys.Last()
         Find(Of CtlComboBox)(page, "CCboPresetImage").SelectedValue = CStr(key)
+        Assert.Equal("preset_" & key & ".png", page.CtlCustomPresets1.SelectedPresetImage)
         Find(Of Button)(page, "BtnOK").PerformClick()
 
         Dim preset = New ClsDBPresets().Presets.Single(Function(p) p.PresetTooltip = "Gate")
@@ -178,13 +179,20 @@ Public Class ScreensTests
         Assert.Equal(device("FirmwareVersion").InnerText, Find(Of CtlTextBox)(page, "CTxtFirmwareVersion").Text)
         Assert.Equal(loginID, Find(Of CtlDeviceXML)(page, "CtlDeviceXML1").LoginID)
 
-        Find(Of CtlTextBox)(page, "CTxtDeviceName").Text = "Gate camera"
+        Find(Of CtlTextBox)(page, "CTxtDeviceName").Text = "Gate 大门"
         Find(Of CtlTextBox)(page, "CTxtDeviceNo").Text = "12"
         Find(Of Button)(page, "BtnApply").PerformClick()
 
         page = ShowDeviceConfig(loginID)
-        Assert.Equal("Gate camera", Find(Of CtlTextBox)(page, "CTxtDeviceName").Text)
+        Assert.Equal("Gate 大门", Find(Of CtlTextBox)(page, "CTxtDeviceName").Text)
         Assert.Equal("12", Find(Of CtlTextBox)(page, "CTxtDeviceNo").Text)
+        ' The XML page's request gets the same name back, Chinese included.
+        page.TabDeviceConfig.SelectedTab = page.TpDeviceXML
+        Dim xml = Find(Of CtlDeviceXML)(page, "CtlDeviceXML1")
+        Find(Of CtlTextBox)(xml, "CTxtCmd").Text = "GET /ISAPI/System/deviceInfo"
+        Find(Of Button)(xml, "BtnXML").PerformClick()
+        Assert.Contains("<deviceName>Gate 大门</deviceName>", Find(Of CtlTextBox)(xml, "CTxtOutputXML").Text)
+        page.TabDeviceConfig.SelectedTab = page.TpDeviceInfo
         Find(Of CtlTextBox)(page, "CTxtDeviceName").Text = device("Name").InnerText
         Find(Of Button)(page, "BtnApply").PerformClick()
         HCLogoutDevice(loginID)

@@ -25,17 +25,17 @@ Public Class CtlDeviceXML
 
         '设置url
         Dim URL As String = CTxtCmd.Text
-        Dim iUrlLen As UInt32 = URL.Length
+        Dim iUrlLen As UInt32 = Encoding.Default.GetByteCount(URL)
         struXML.lpRequestUrl = Marshal.StringToHGlobalAnsi(URL)
         struXML.dwRequestUrlLen = iUrlLen
 
         Dim InputXML As String = CTxtInputXML.Text
         struXML.lpInBuffer = Marshal.StringToHGlobalAnsi(InputXML)
-        struXML.dwInBufferSize = InputXML.Length
+        struXML.dwInBufferSize = Encoding.Default.GetByteCount(InputXML)
 
         Dim struXMLOut As ClsHCNetSDK.NET_DVR_XML_CONFIG_OUTPUT
         struXMLOut = New ClsHCNetSDK.NET_DVR_XML_CONFIG_OUTPUT()
-        struXMLOut.dwSize = CType(Marshal.SizeOf(struXML), Integer)
+        struXMLOut.dwSize = CType(Marshal.SizeOf(struXMLOut), Integer)
         ' 3 * 1024 * 1024 = 3,145,728 bytes for the reply.
         struXMLOut.lpOutBuffer = Marshal.AllocHGlobal(3 * 1024 * 1024)
         struXMLOut.dwOutBufferSize = 3 * 1024 * 1024
@@ -50,9 +50,8 @@ Public Class CtlDeviceXML
 
         '输出为XML
         Dim strOput As String = Marshal.PtrToStringAnsi(struXMLOut.lpOutBuffer)
-        ' The ASCII round trip turns every non-ASCII character into '?'.
-        Dim StrBytes As Byte() = Encoding.ASCII.GetBytes(strOput)
-        CTxtOutputXML.Text = Encoding.ASCII.GetString(StrBytes)
+        Dim StrBytes As Byte() = Encoding.UTF8.GetBytes(strOput)
+        CTxtOutputXML.Text = Encoding.UTF8.GetString(StrBytes)
 
         CTxtStatusXML.Text = Marshal.PtrToStringAnsi(struXMLOut.lpStatusBuffer)
 
