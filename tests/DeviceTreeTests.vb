@@ -190,6 +190,10 @@ Public Class DeviceTreeTests
                     Assert.Equal(1, grid.Rows.Count)
                     Assert.Equal(m_Cfg.Element("Address").Value, ipOf())
                     Assert.Equal(m_Cfg.Element("MAC").Value, Replace(CStr(grid.Rows(0).Cells("mac").Value), vbNullChar, ""))
+                    ' Its support flags: IPv6 is supported, and DHCP is off (devices.config).
+                    Dim status = G_LangWK.GetUnit("controls").GetUnit("CtlSADPList").GetUnit("status")
+                    Assert.Equal(status.GetUnit("supported").GetText, grid.Rows(0).Cells("is_support_ipv6").Value)
+                    Assert.Equal(status.GetUnit("Disabled").GetText, grid.Rows(0).Cells("ipv4_dhcp_status").Value)
                     ' Added to the client under the selected point through the device login.
                     grid.Rows(0).Selected = True
                     m.CtlMonitorPoints1.TvMonitorPoints.SelectedNode = m.CtlMonitorPoints1.TvMonitorPoints.Nodes(0).Nodes(0)

@@ -175,7 +175,8 @@ Partial Public Class ClsSADP
         i.szIPv6Address = SimState.ToBytes(d.IPv6Address, 46)
         i.szIPv6Gateway = SimState.ToBytes(d.IPv6Gateway, 46)
         i.byIPv6MaskLen = d.IPv6PrefixLength
-        i.bySupport = CByte(Asc("1"))
+        ' Bit flags: IPv6 (&H1), changing IPv6 (&H2) and DHCP (&H4) are supported.
+        i.bySupport = CByte(&H1 Or &H2 Or &H4)
         i.byDhcpEnabled = If(d.DhcpEnabled, CByte(1), CByte(0))
         i.wHttpPort = CUShort(d.HttpPort)
         i.wDigitalChannelNum = CUShort(d.ChannelCount)
