@@ -69,6 +69,9 @@ Public Class PTZTests
                 Return ptz.CDgvPresets.Rows.Count = CInt(m_Cfg.Element("Presets").Value)
             End Function,
             Function()
+                ' A click on a plain picture button keeps its highlight colour.
+                Raise(ptz.PictureBox1.Controls.Find("PictureBox2", False)(0), "OnClick", EventArgs.Empty)
+                Assert.Equal(SystemColors.Highlight, ptz.PictureBox1.Controls.Find("PictureBox1", False)(0).BackColor)
                 Dim before = Position()
                 Press(ptz.PicPTZRight)
                 Assert.NotEqual(before, Position())

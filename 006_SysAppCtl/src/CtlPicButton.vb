@@ -75,17 +75,17 @@ Public Class CtlPicButton
             ' Outside check mode the state is forced off and no event is raised.
             If Not CheckMode Then
                 m_Checked = False
-                PictureBox1.BackColor = Color.Transparent
+                PictureBox1.BackColor = HighLightBackColor
                 PictureBox2.BackColor = Color.Transparent
                 Exit Property
             End If
-            ' Back colors are reapplied even when the value is unchanged, which overwrites any
-            ' HighLightBackColor.
+            ' Back colors are reapplied even when the value is unchanged; unchecked, the hover box
+            ' gets HighLightBackColor back.
             If Value Then
                 PictureBox1.BackColor = CheckedBackColor
                 PictureBox2.BackColor = CheckedBackColor
             Else
-                PictureBox1.BackColor = Color.Transparent
+                PictureBox1.BackColor = HighLightBackColor
                 PictureBox2.BackColor = Color.Transparent
             End If
             If m_Checked <> Value Then
@@ -152,12 +152,14 @@ Public Class CtlPicButton
 
     Public Property HighLightBackColor() As Color
         Set(ByVal Value As Color)
+            _HighLightBackColor = Value
             PictureBox1.BackColor = Value
         End Set
         Get
-            Return PictureBox1.BackColor
+            Return _HighLightBackColor
         End Get
     End Property
+    Private _HighLightBackColor As Color = Color.Transparent
 
     Public Property CheckedBackColor() As Color
         Set(ByVal Value As Color)
