@@ -156,9 +156,9 @@ Public Class CtlCustomPresets
                 If Me.SelectedIndex >= 0 Then
                     Dim btn = CType(Me.m_Presets(Me.SelectedIndex), Windows.Forms.Control)
                     Dim preset = CType(btn.Tag, ClsDBPresets.DBPresetInfo)
-                    res = btn.Name
+                    res = "preset_" & preset.PresetImage & ".png"
                 Else
-                    res = -1
+                    res = ""
                 End If
             Catch ex As Exception
                 res = ""
