@@ -48,6 +48,7 @@ Public Class CtlPlanActionInfo
 
         If m_ActionType = 0 Then
             RdbPicture.Checked = True
+            CDtActInterval.Enabled = True
         Else
             RdbVideo.Checked = True
             ' Video actions have no snapshot interval.
@@ -142,11 +143,11 @@ Public Class CtlPlanActionInfo
         End If
 
         ' ActionOrder holds preset values separated by commas. An empty string yields one empty
-        ' entry, which matches no preset.
+        ' entry, which matches no preset, so every box is cleared.
         Dim als As New ArrayList(Split(m_PlanAction.ActionOrder, ",").ToArray)
         For Each itm As ListViewItem In LvOrders.Items
             Dim pst As ClsDBPresets.DBPresetInfo = itm.Tag
-            If als.Contains(CStr(pst.PresetValue)) Then itm.Checked = True
+            itm.Checked = als.Contains(CStr(pst.PresetValue))
         Next
 
     End Sub
