@@ -317,12 +317,12 @@ Public Class ClsPlanActions
                 G_DBWorker.DeleteRow(r) '--老的纪录
             Next
             ' The list is only cleared after every delete succeeds, so if a delete throws, its
-            ' rows stay for the next save. If UpdateTable throws, the deletes are already done and
+            ' rows stay for the next save. If UpdateTable fails, the deletes are already done and
             ' the list is already empty.
             m_PlanActionsDTDelete.Rows.Clear()
 
             '--保存
-            G_DBWorker.UpdateTable(m_PlanActionsDT)
+            If Not G_DBWorker.UpdateTable(m_PlanActionsDT) Then Return False
             Return True
         Catch ex As Exception
             Return False

@@ -256,9 +256,9 @@ Public Class ClsPlanDates
     End Sub
 
     Public Function SavePlanDates() As Boolean
-        ' An exception in any step returns False, and the steps done before it stay done.
+        ' A failed step or an exception returns False, and the steps done before it stay done.
         Try
-            m_PlanActions.SavePlanActions()
+            If Not m_PlanActions.SavePlanActions() Then Return False
 
             For Each dr As DataRow In m_PlanDatesDTDelete.Rows
                 G_DBWorker.DeleteRow(dr)
@@ -266,7 +266,7 @@ Public Class ClsPlanDates
 
             m_PlanDatesDTDelete.Rows.Clear()
 
-            G_DBWorker.UpdateTable(m_PlanDatesDT)
+            If Not G_DBWorker.UpdateTable(m_PlanDatesDT) Then Return False
 
             Return True
         Catch ex As Exception

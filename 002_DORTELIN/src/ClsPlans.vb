@@ -245,8 +245,9 @@ Public Class ClsPlans
     End Function
 
     Public Function UpdatePlan(plan As PlanInfo) As Boolean
-        If ContainsPlanID(plan.PlanID) Then
-            Dim drs_planinfo() As DataRow = m_PlansDT.Select("plan_id=" & plan.PlanID)
+        ' A plan removed but not saved is only in the delete list, so it is looked up in the cache.
+        Dim drs_planinfo() As DataRow = m_PlansDT.Select("plan_id=" & plan.PlanID)
+        If drs_planinfo.Length > 0 Then
             drs_planinfo(0).Item(PlanDataColumnEnum.plan_name.ToString) = plan.PlanName
             drs_planinfo(0).Item(PlanDataColumnEnum.plan_type.ToString) = plan.PlanType
             drs_planinfo(0).Item(PlanDataColumnEnum.plan_enabled.ToString) = plan.PlanEnabled
@@ -278,9 +279,9 @@ Public Class ClsPlans
 
     Public Function SavePlans() As Boolean
         Try
-            ' Order is dates, then deletes, then inserts and updates. Any exception returns False
-            ' without detail.
-            Call m_PlanDates.SavePlanDates()
+            ' Order is dates, then deletes, then inserts and updates. A failed step or any exception
+            ' returns False without detail.
+            If Not m_PlanDates.SavePlanDates() Then Return False
 
             For Each dr As DataRow In m_PlansDTDelete.Rows
                 G_DBWorker.DeleteRow(dr)
@@ -288,7 +289,7 @@ Public Class ClsPlans
             ' Cleared only after every DeleteRow succeeded. A failure leaves the whole list to be
             ' replayed on the next save.
             m_PlansDTDelete.Rows.Clear()
-            G_DBWorker.UpdateTable(m_PlansDT)
+            If Not G_DBWorker.UpdateTable(m_PlansDT) Then Return False
 
             Return True
         Catch ex As Exception
