@@ -130,9 +130,9 @@ Public Class CtlLocalPlayBackList
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub CtlLocalPlayBackList_Resize(sender As Object, e As EventArgs) Handles MyBase.Resize
-        If ScLocalPlayBackList.Width > 0 Then
+        If ScLocalPlayBackList.Width >= ScLocalPlayBackList.Panel1MinSize + 50 Then
             ' Caps the left pane near its 160 minimum. At a width of 913, Panel2 needs 703 px,
-            ' leaving at most 204 px for Panel1. This is skipped at zero width, where the value
+            ' leaving at most 204 px for Panel1. This is skipped below 210 px, where the value
             ' would be negative.
             ScLocalPlayBackList.Panel2MinSize = ScLocalPlayBackList.Width - ScLocalPlayBackList.Panel1MinSize - 50
         End If
