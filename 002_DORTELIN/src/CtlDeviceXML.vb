@@ -50,8 +50,7 @@ Public Class CtlDeviceXML
 
         '输出为XML
         Dim strOput As String = Marshal.PtrToStringAnsi(struXMLOut.lpOutBuffer)
-        Dim StrBytes As Byte() = Encoding.UTF8.GetBytes(strOput)
-        CTxtOutputXML.Text = Encoding.UTF8.GetString(StrBytes)
+        CTxtOutputXML.Text = strOput
 
         CTxtStatusXML.Text = Marshal.PtrToStringAnsi(struXMLOut.lpStatusBuffer)
 

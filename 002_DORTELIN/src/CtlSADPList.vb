@@ -174,11 +174,11 @@ Public Class CtlSADPList
                 row.Cells(SADPInfoColumnEnum.ipv6_gateway.ToString).Value = ipv6_gateway   'IPv6 网关
                 row.Cells(SADPInfoColumnEnum.ipv6_subnet_prefix_length.ToString).Value = ipv6_subnet_prefix_length   'IPv6子网前缀长度
                 row.Cells(SADPInfoColumnEnum.is_support_ipv6.ToString).Value = is_support_ipv6   ' 是否支持 IPv6
-                row.Cells(SADPInfoColumnEnum.is_support_ipv6_modification.ToString).Value = IIf((tmpDeviceInfo.struSadpDeviceInfo.bySupport And &H2) <> 0, supported, notSupported)   '是否支持修改 IPv6
+                row.Cells(SADPInfoColumnEnum.is_support_ipv6_modification.ToString).Value = is_support_ipv6_modification   '是否支持修改 IPv6
                 row.Cells(SADPInfoColumnEnum.is_support_dhcp.ToString).Value = IIf((tmpDeviceInfo.struSadpDeviceInfo.bySupport And &H4) <> 0, enabled, disabled)    '是否支持 DHCP
                 row.Cells(SADPInfoColumnEnum.ipv4_dhcp_status.ToString).Value = IIf(tmpDeviceInfo.struSadpDeviceInfo.byDhcpEnabled = 1, enabled, disabled)   'IPv4 DHCP 状态
-                row.Cells(SADPInfoColumnEnum.is_support_ezviz.ToString).Value = IIf(tmpDeviceInfo.struSadpDeviceInfo.byEZVIZCode = 1, supported, notSupported)   ' 支持萤石云
-                row.Cells(SADPInfoColumnEnum.ezviz_status.ToString).Value = IIf(tmpDeviceInfo.struSadpDeviceInfo.byEZVIZCode = 1, supported, notSupported)   '萤石云状态
+                row.Cells(SADPInfoColumnEnum.is_support_ezviz.ToString).Value = is_support_ezviz   ' 支持萤石云
+                row.Cells(SADPInfoColumnEnum.ezviz_status.ToString).Value = ezviz_status   '萤石云状态
             Catch ex As Exception
                 ClsLog.WriteLog(ex.Message)
             End Try
